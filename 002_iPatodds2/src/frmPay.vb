@@ -155,7 +155,8 @@ Public Class frmPay
         HEAD月 = NumericUpDown1.Value.ToString
         DirName = App設定.OdzPath & HEAD月 & "\"
 
-        ' If the year folder is missing, the file list is left as it was.
+        ' If the year folder is missing, the file list is left empty.
+        ComboBox2.Items.Clear()
         If Not IO.Directory.Exists(DirName) Then Exit Sub
 
         ' This appends the month index, so 2023 with index 5 gives "202305". That is compared with
@@ -163,7 +164,6 @@ Public Class frmPay
         HEAD月 = HEAD月 & ComboBox1.SelectedIndex.ToString("00")
         検索ファイル = "*.pay2"
 
-        ComboBox2.Items.Clear()
         ' Item 0 is a heading, not a file. Selecting it opens nothing.
         ComboBox2.Items.Add("払戻一覧")
 

@@ -171,7 +171,8 @@ Public Class frmPay
         ' end with a separator.
         strPYMD = NumericUpDown1.Value.ToString
         strPath = OdzPath & strPYMD & "\"
-        ' Without a year folder, ComboBox2 keeps its old list.
+        ' Without a year folder, ComboBox2 is left empty.
+        ComboBox2.Items.Clear()
         If IO.Directory.Exists(strPath) = False Then Exit Sub
 
 
@@ -182,7 +183,6 @@ Public Class frmPay
         Dim targetDir As String
         Dim filePath As String
 
-        ComboBox2.Items.Clear()
         ' Item 0 is a heading only, and the ComboBox2 handler opens nothing for it.
         ComboBox2.Items.Add("払戻一覧")
 
