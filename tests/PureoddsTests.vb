@@ -7,14 +7,14 @@ Public Class PureoddsTests
     ' blank slots for the rest, 813 bytes in all.
     Private Shared Function PayLine(race As Integer) As String
         Return "東京0502" & "20240526" & " " & race.ToString.PadLeft(2) & "R" &
-            " " & race.ToString.PadLeft(2) & (race * 100).ToString("#,0").PadLeft(10) & Space(779) & "z"
+            " " & race.ToString.PadLeft(2) & (race * 100).ToString("#,0").PadLeft(10) & Space(779) & "z" & vbCrLf
     End Function
 
     <Fact>
     Public Sub PayoutFileIsListedByMonthAndShown()
         Dim odz As String = IO.Path.Combine(IO.Path.GetTempPath(), "pure" & Guid.NewGuid.ToString("N")) & "\"
         IO.Directory.CreateDirectory(odz & "2024")
-        IO.File.WriteAllLines(odz & "2024\東京20240526.pay2", Enumerable.Range(1, 12).Select(AddressOf PayLine))
+        IO.File.WriteAllText(odz & "2024\東京20240526.pay2", String.Concat(Enumerable.Range(1, 12).Select(AddressOf PayLine)))
         IO.File.Delete(AppPath() & "Pureodds2.ini.config")
         Call New iniXML(AppPath() & "Pureodds2.ini.config").WriteProfileString("dirOdz", odz)
         Confing_Open()
@@ -28,7 +28,7 @@ Public Class PureoddsTests
         frm.ComboBox1.SelectedIndex = 4
         Assert.Equal(1, frm.ComboBox2.Items.Count)
 
-        frm.ComboBox1.SelectedIndex = 0
+        frm.ComboBox1.SelectedIndex = 5
         frm.ComboBox2.SelectedIndex = 1
         For race = 1 To 12
             Assert.Equal(race.ToString.PadLeft(2), frm.DataGridView1.Item(0, race * 3 - 3).Value)

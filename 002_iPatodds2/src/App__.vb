@@ -111,7 +111,6 @@ Module App設定
         ' Create truncates any existing file before writing.
         Dim fstr As New System.IO.FileStream(strIni, System.IO.FileMode.Create)
         objser.Serialize(fstr, appSettings)
-        DoEvents()
 
         fstr.Close()
 

@@ -76,9 +76,9 @@ Public Class frmSET
             PatBox3(i).Text = Lbl(i)
 
             If i <> 4 Then
-                PatTxt1(i).Text = appSettings.inf.PatNo1(i)
-                PatTxt2(i).Text = appSettings.inf.PatNo2(i)
-                PatTxt3(i).Text = appSettings.inf.PatNo3(i)
+                PatTxt1(i).Text = inf.PatNo1(i)
+                PatTxt2(i).Text = inf.PatNo2(i)
+                PatTxt3(i).Text = inf.PatNo3(i)
             End If
         Next
 
@@ -143,18 +143,18 @@ Public Class frmSET
 
         ' These copies are trimmed, while the fields saved above take the text untrimmed.
         For i As Integer = 0 To 3
-            appSettings.inf.PatNo1(i) = PatTxt1(i).Text.Trim
-            appSettings.inf.PatNo2(i) = PatTxt2(i).Text.Trim
-            appSettings.inf.PatNo3(i) = PatTxt3(i).Text.Trim
+            inf.PatNo1(i) = PatTxt1(i).Text.Trim
+            inf.PatNo2(i) = PatTxt2(i).Text.Trim
+            inf.PatNo3(i) = PatTxt3(i).Text.Trim
 
             ' Any account number other than 1 or 2 falls through to account 3.
             Select Case appSettings.PatNumber
                 Case 1
-                    PatNum(i) = appSettings.inf.PatNo1(i)
+                    PatNum(i) = inf.PatNo1(i)
                 Case 2
-                    PatNum(i) = appSettings.inf.PatNo2(i)
+                    PatNum(i) = inf.PatNo2(i)
                 Case Else
-                    PatNum(i) = appSettings.inf.PatNo3(i)
+                    PatNum(i) = inf.PatNo3(i)
             End Select
         Next
 
@@ -330,7 +330,7 @@ Public Class frmSET
             PsCheck = True
             TextBox17.Text = ""
             TextBox18.Text = ""
-            appSettings.inf.LoginID = ss
+            inf.LoginID = ss
             appSettings.LoginID = ss
             frmMain.Text = SoftName & " ver " & SoftVersion
             Set_Close()
@@ -354,10 +354,10 @@ Public Class frmSET
             appSettings.Pat2_ansyou = ID_Change(.TextBox5.Text)
             appSettings.Pat2_ARS = ID_Change(.TextBox6.Text)
 
-            appSettings.inf.PatNum(0) = .TextBox3.Text
-            appSettings.inf.PatNum(1) = .TextBox4.Text
-            appSettings.inf.PatNum(2) = .TextBox5.Text
-            appSettings.inf.PatNum(3) = .TextBox6.Text
+            inf.PatNum(0) = .TextBox3.Text
+            inf.PatNum(1) = .TextBox4.Text
+            inf.PatNum(2) = .TextBox5.Text
+            inf.PatNum(3) = .TextBox6.Text
 
         End With
 

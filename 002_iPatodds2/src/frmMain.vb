@@ -1,0 +1,51 @@
+Option Compare Text
+
+Public Class frmMain
+
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Dim i As Integer
+
+        Me.Text = SoftText
+        PsCheck = Pat_Number_Check()
+
+        For i = 0 To 120
+            ToolStripComboBox7.Items.Add(i.ToString)
+        Next
+        ToolStripComboBox7.SelectedIndex = 0
+
+        With DataGridView1
+            .ColumnCount = 12
+            .RowCount = 8
+            For i = 0 To 11
+                .Columns(i).HeaderText = (i + 1).ToString & "R"
+            Next
+            Dim Lbl() As String = {"単複枠", "馬連", "ワイド", "馬単", "３連複", "３連単", "成績", "出馬表"}
+            For i = 0 To 7
+                .Rows(i).HeaderCell.Value = Lbl(i)
+            Next
+        End With
+
+        If IO.File.Exists(AppPath() & "JraDen2.txt") Then KAISAI_FILE()
+    End Sub
+
+    Private Sub frmMain_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Confing_Close()
+    End Sub
+
+    Private Sub ToolStripComboBox8_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ToolStripComboBox8.SelectedIndexChanged
+        Padock_Kakutei()
+    End Sub
+
+    Private Sub CheckedListBox2_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles CheckedListBox2.ItemCheck
+        OdzBaba(e.Index) = (e.NewValue = CheckState.Checked)
+    End Sub
+
+    Private Sub SetMenu_Click(sender As Object, e As EventArgs) Handles SetMenu.Click
+        frmSET.ShowDialog()
+    End Sub
+
+    Private Sub PayMenu_Click(sender As Object, e As EventArgs) Handles PayMenu.Click
+        frmPay.Show()
+    End Sub
+
+End Class
