@@ -276,11 +276,12 @@ Module オッズビュア
             .DefaultCellStyle.SelectionForeColor = Color.Black
 
             ' The two 枠単 columns of each block (8-9 and 15-16) are narrowed instead of removed, so
-            ' every later column keeps its index.
-            .Columns(8).Width = 0
-            .Columns(9).Width = 0
-            .Columns(15).Width = 0
-            .Columns(16).Width = 0
+            ' every later column keeps its index. Mono refuses a width below MinimumWidth, which .NET
+            ' quietly takes instead.
+            .Columns(8).Width = .Columns(8).MinimumWidth
+            .Columns(9).Width = .Columns(9).MinimumWidth
+            .Columns(15).Width = .Columns(15).MinimumWidth
+            .Columns(16).Width = .Columns(16).MinimumWidth
         End With
 
         '３連複３着番組
@@ -383,10 +384,10 @@ Module オッズビュア
             .EnableHeadersVisualStyles = False
             .DefaultCellStyle.SelectionBackColor = Color.WhiteSmoke
             .DefaultCellStyle.SelectionForeColor = Color.Black
-            .Columns(8).Width = 0
-            .Columns(9).Width = 0
-            .Columns(15).Width = 0
-            .Columns(16).Width = 0
+            .Columns(8).Width = .Columns(8).MinimumWidth
+            .Columns(9).Width = .Columns(9).MinimumWidth
+            .Columns(15).Width = .Columns(15).MinimumWidth
+            .Columns(16).Width = .Columns(16).MinimumWidth
         End With
 
         '３連単
@@ -706,5 +707,86 @@ Module オッズビュア
         End With
 
     End Sub
+
+    ''' <summary>
+    ''' Loads the race on row Index of DataGridView1 through the readers of オッズ読込, fills the
+    ''' per-horse table, the entries, the result and the payouts, then the pair and trio tables.
+    ''' </summary>
+    Public Sub Race_Viewer(ByVal Index As Integer)
+        Dim i, j, n As Integer
+        Dim Yomi As String
+        With frmDen.DataGridView1.Rows(Index)
+            Yomi = OdzPath & Left(.Cells(9).Value, 4) & "\" & .Cells(0).Value & .Cells(9).Value & "R" & Format(.Cells(1).Value, "00")
+        End With
+        Den = New pDen : Den.Pat_Den(Yomi)
+        Wak = New pWak : Wak.Pat_Odds(Yomi) : Wak.Odds_Ninki() : Wak.Odds_Ninki_Sort()
+        Uma = New pUma : Uma.Pat_Odds(Yomi) : Uma.Odds_Ninki()
+        オッズ読込.Wide = New pWide : オッズ読込.Wide.Pat_Odds(Yomi) : オッズ読込.Wide.Odds_Ninki()
+        Tan2 = New pTan2 : Tan2.Pat_Odds(Yomi) : Tan2.Odds_Ninki()
+        Fuk = New pFuk3 : Fuk.Pat_Odds(Yomi)
+        Tan3 = New pTan3 : Tan3.Pat_Odds(Yomi)
+        Sei = New pSei : Sei.Pat_Sei(Yomi)
+
+        With frmDen.DataGridView2
+            .Rows.Clear()
+            For i = 1 To intVal(Wak.Tosu)
+                n = .Rows.Add(i, Val(Wak.Tan(i)), Val(Wak.RankTan(i)))
+                If Uma.FileExists Then .Item(3, n).Value = CDbl(Uma.Rank(i))
+                If オッズ読込.Wide.FileExists Then .Item(4, n).Value = CDbl(オッズ読込.Wide.Rank(i))
+                If Tan2.FileExists Then .Item(5, n).Value = CDbl(Tan2.Rank(i))
+                .Item(6, n).Value = Den.Bamei(i)
+                If SeiNo(i) > 0 Then .Item(10, n).Value = Val(Sei.Chakujun(SeiNo(i)))
+                .Item(11, n).Value = Val(Wak.Tan(i))
+                .Item(12, n).Value = Val(Wak.FukL(i))
+                .Item(13, n).Value = Val(Wak.FukH(i))
+                .Item(14, n).Value = Val(Wak.RankTan(i))
+                .Item(15, n).Value = Val(Wak.RankFukL(i))
+                If Wak.SrtTanSisu(i) <> "" Then .Item(16, n).Value = Val(Wak.SrtTanSisu(i))
+            Next
+        End With
+
+        With frmDen.DataGridView3
+            .Rows.Clear()
+            For i = 1 To intVal(Den.Tosu)
+                n = SeiNo(i)
+                .Rows.Add(Den.Uma(i), Den.Bamei(i), Den.Kisi(i), Den.Minarai(i), Den.Juryo(i).Trim, Den.Batai(i).Trim, Den.ZogenPlsMns(i),
+                          Wak.Tan(i).Trim, Wak.FukL(i).Trim, Wak.FukH(i).Trim, Den.Age(i).Trim, Sei.Chakujun(n).Trim, Sei.Chakusa(n).Trim, Den.Uma(i))
+            Next
+        End With
+
+        With frmDen.DataGridView17
+            .Rows.Clear()
+            For i = 1 To intVal(Sei.Tosu)
+                .Rows.Add(Sei.Chakujun(i).Trim, Sei.UmaNo(i).Trim, Sei.Bamei(i).Trim, Sei.Chakusa(i).Trim)
+            Next
+        End With
+
+        '式別ごとの払戻枠数と馬番・配当
+        Dim Siki() As String = {"単勝", "複勝", "枠連", "馬連", "馬単", "ワイド", "３連複", "３連単", "返還"}
+        Dim Max() As Integer = {3, 5, 3, 3, 6, 9, 5, 9, 9}
+        Dim Kumi() As Func(Of Integer, String) = {AddressOf Sei.Tan, AddressOf Sei.Fuk, AddressOf Sei.Wak, AddressOf Sei.Uma, AddressOf Sei.Tan2,
+                                                  AddressOf Sei.Wide, AddressOf Sei.Fuk3, AddressOf Sei.Tan3, AddressOf Sei.Henkan}
+        Dim Pay() As Func(Of Integer, String) = {AddressOf Sei.TanPay, AddressOf Sei.FukPay, AddressOf Sei.WakPay, AddressOf Sei.UmaPay, AddressOf Sei.Tan2Pay,
+                                                 AddressOf Sei.WidePay, AddressOf Sei.Fuk3Pay, AddressOf Sei.Tan3Pay, Function(k) ""}
+        With frmDen.DataGridView18
+            .Rows.Clear()
+            For i = 0 To Siki.GetUpperBound(0)
+                For j = 1 To Max(i)
+                    If Kumi(i)(j).Trim <> "" Then .Rows.Add(Siki(i), Kumi(i)(j).Trim, Pay(i)(j).Trim)
+                Next
+            Next
+        End With
+
+        Odds_Ninki()
+    End Sub
+
+    ''' <summary>
+    ''' The result slot (1-18) of horse Uma, or 0 when the result does not list it.
+    ''' </summary>
+    Private Function SeiNo(ByVal Uma As Integer) As Integer
+        For SeiNo = 18 To 1 Step -1
+            If intVal(Sei.UmaNo(SeiNo)) = Uma Then Exit Function
+        Next
+    End Function
 
 End Module

@@ -48,4 +48,8 @@ Public Class frmMain
         frmPay.Show()
     End Sub
 
+    Private Sub DenMenu_Click(sender As Object, e As EventArgs) Handles DenMenu.Click
+        frmDen.Show()
+    End Sub
+
 End Class
