@@ -98,8 +98,8 @@ Public Class Sort
     End Sub
 
     ''' <summary>
-    ''' Row-first table, Srt(row, field), sorted by field SortNo. Fields 1 to Sortkz are swapped
-    ''' between rows.
+    ''' Row-first table, Srt(row, field), sorted by field SortNo, whose numbers compare by value.
+    ''' Fields 1 to Sortkz are swapped between rows.
     ''' </summary>
     Public Sub Sort_Min(ByVal Srt(,) As String, ByVal Sum As Integer, ByVal SortNo As Integer, ByVal Sortkz As Integer)
         Dim i, j, k As Integer
@@ -109,7 +109,7 @@ Public Class Sort
                 ' This runs once per comparison, Sum*(Sum-1)/2 times in all. With 100 rows that is
                 ' 4950 calls, each letting the window handle pending messages.
                 DoEvents()
-                If Srt(i, SortNo) < Min Then Min = Srt(i, SortNo) : j = i
+                If Val(Srt(i, SortNo)) < Val(Min) Then Min = Srt(i, SortNo) : j = i
             Next i
             For i = 1 To Sortkz
                 Dat = Srt(k, i)
