@@ -50,7 +50,7 @@ Public Class ViewerTests
         Put(".wide", Odz & String.Concat(From a In H, b In H Where a < b Select " " & F2(a) & " " & F2(b) & N(T(a) * T(b) / 6, 6) & N(T(a) * T(b) / 4, 6)), 2906)
         Put(".tan", Odz & String.Concat(From a In H, b In H Where a <> b Select " " & F2(a) & " " & F2(b) & N(T(a) * T(b) * 0.9 + T(a), 6)), 3824)
         Put(".fuk3", Odz & String.Concat(From a In H, b In H, c In H Where a < b And b < c Select " " & F2(a) & " " & F2(b) & " " & F2(c) & N(T(a) * T(b) * T(c) / 50, 6)), 12392)
-        Put(".tan3", Odz & String.Concat(From a In H, b In H, c In H Where a <> b And b <> c And a <> c Select " " & F2(a) & " " & F2(b) & " " & F2(c) & N(T(a) * T(b) * T(c) / 10 + T(a), 8)), 83384)
+        Put(".tan3", Odz & String.Concat(From a In H, b In H, c In H Where a <> b And b <> c And a <> c Select " " & F2(a) & " " & F2(b) & " " & F2(c) & N(T(a) * T(b) * T(c) / 10 + T(a) + T(b) / 2, 8)), 83384)
         Put(".den", Header(r, " ") & String.Concat(From a In H Select "1" & a & F2(a) & StrFont(Bamei(r, a), 30) & StrFont("牡3", 6) & (470 + a) & "+  2" &
             StrFont(Kisi(a Mod 3), 20) & "57.0" & StrFont(Chok(a Mod 2), 30)), 1948)
         ' Results in finishing order, then the payout slots: 単, 複, 枠連 (none with 8 runners), 馬連,
@@ -171,7 +171,7 @@ Public Class ViewerTests
                          {1, 2, 3, 4, 5, 6, 7}.Select(Function(c) Den.DataGridView6.Item(c, i).Value))
         Next
         Dim Trios = (From a In H, b In H, c In H Where a < b And b < c Select {a, b, c}).ToArray
-        Dim Tan3 = Function(u() As Integer, x As Integer, y As Integer, z As Integer) N(T(u(x)) * T(u(y)) * T(u(z)) / 10 + T(u(x)), 8)
+        Dim Tan3 = Function(u() As Integer, x As Integer, y As Integer, z As Integer) N(T(u(x)) * T(u(y)) * T(u(z)) / 10 + T(u(x)) + T(u(y)) / 2, 8)
         Assert.Equal(56, Den.DataGridView7.RowCount)
         For i = 0 To 55
             Dim u = Trios(i)
@@ -200,7 +200,7 @@ Public Class ViewerTests
         Assert.Equal(21, Den.DataGridView5.RowCount)
         For k = 0 To 20
             Dim u = Pairs(k).u, s = Pairs(k).s
-            Assert.Equal({UmaStr3(6, u, s), N(4 * T(u) * T(s) / 50, 6), N(4 * T(u) * T(s) / 10 + 4, 8), N(4 * T(u) * T(s) / 10 + T(s), 8)},
+            Assert.Equal({UmaStr3(6, u, s), N(4 * T(u) * T(s) / 50, 6), N(4 * T(u) * T(s) / 10 + 4 + T(u) / 2, 8), N(4 * T(u) * T(s) / 10 + T(s) + T(u) / 2, 8)},
                          {2, 3, 4, 9}.Select(Function(c) Den.DataGridView5.Item(c, k).Value))
         Next
     End Sub
