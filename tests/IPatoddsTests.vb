@@ -3,6 +3,28 @@ Imports iPatodds2
 
 Public Class IPatoddsTests
 
+    Private ReadOnly odz As String = IO.Path.Combine(IO.Path.GetTempPath(), "ipat" & Guid.NewGuid.ToString("N")) & "\"
+
+    ' One meeting, 東京 2回8日 2024/05/26, twelve races of 8 runners, read by frmMain at load.
+    Private Function ShowMeeting() As frmMain
+        IO.Directory.CreateDirectory(odz & "2024")
+        IO.File.WriteAllText(AppPath() & "JraDen2.txt", String.Concat(Enumerable.Range(1, 12).Select(
+            Function(r) "01," & r.ToString("00") & ",東京,02回,08日,2024/05/26,10:00,20240525,日,3歳未勝利,,,芝,1600,8,,x" & vbCrLf)))
+        App設定.appSettings = New SetConfing
+        App設定.OdzPath = odz
+        PsCheck = False
+        Dim frm = Global.iPatodds2.My.MyProject.Forms.frmMain
+        frm.Show()
+        IO.File.Delete(AppPath() & "JraDen2.txt")
+        Return frm
+    End Function
+
+    ' The header every race file starts with: bytes 1-130 of shared/notes/files.md.
+    Private Shared Function Header(flag As String) As String
+        Return StrFont("東京", 4) & "01080208202405261000" & flag & StrFont("テスト特別", 30) & StrFont("サラ系3歳", 10) &
+            Space(16) & StrFont("未勝利", 10) & "1600" & StrFont("芝", 10) & Space(20) & "10:00"
+    End Function
+
     <Fact>
     Public Sub LicenceGateStaysClosedWithoutRegistration()
         PsCheck = False
@@ -17,17 +39,9 @@ Public Class IPatoddsTests
 
     <Fact>
     Public Sub MeetingListAndStatusGridFromJraDen2()
-        Dim odz As String = IO.Path.Combine(IO.Path.GetTempPath(), "ipat" & Guid.NewGuid.ToString("N")) & "\"
         IO.Directory.CreateDirectory(odz & "2024")
         IO.File.WriteAllText(odz & "2024\東京20240526R01.wak", "x" & vbCrLf)
-        IO.File.WriteAllText(AppPath() & "JraDen2.txt", String.Concat(Enumerable.Range(1, 12).Select(
-            Function(r) "01," & r.ToString("00") & ",東京,02回,08日,2024/05/26,10:00,20240525,日,3歳未勝利,,,芝,1600,8,,x" & vbCrLf)))
-        App設定.appSettings = New SetConfing
-        App設定.OdzPath = odz
-        PsCheck = False
-
-        Dim frm = Global.iPatodds2.My.MyProject.Forms.frmMain
-        frm.Show()
+        Dim frm = ShowMeeting()
         Assert.Equal({"全馬場", "東京０８日 05/26 (日)"}, frm.CheckedListBox2.Items.Cast(Of String))
         Assert.Equal("2024/05/26", KS(1).Today)
         Assert.Equal("3歳未勝利", KS(1).Label(12))
@@ -37,7 +51,53 @@ Public Class IPatoddsTests
         Assert.Equal("×", frm.DataGridView1.Item(0, 0).Value)
         Assert.Equal("", frm.DataGridView1.Item(1, 0).Value)
         frm.Close()
-        IO.File.Delete(AppPath() & "JraDen2.txt")
+    End Sub
+
+    <Fact>
+    Public Sub LegacyTextFilesFromOneMeeting()
+        ShowMeeting().Close()
+        App設定.OldPath = odz
+        KAISAI_INFO_MAKE()
+        Assert.Equal({"02回東京08日20240526(日)20240525天候:         芝:           ダート:       "}, IO.File.ReadAllLines(odz & "Jrainfo.txt"))
+        Dim time As String = IO.File.ReadAllLines(odz & "Jratime.txt").Single
+        Assert.StartsWith("第02回  東京競馬  第08日  (日)       天候:", time)
+        Assert.EndsWith("12R10:00 08締切 " & Space(30), time)
+
+        IO.File.WriteAllText(AppPath() & "Jraodz2.txt", "01,11,東京,02回,08日,2024/05/26,15:40,202405261540,日,オープン,テスト特別,G1,t1,w1,u1,wd1,ut1,f1,t3" & vbCrLf)
+        ODDS_INFO_MAKE()
+        IO.File.Delete(AppPath() & "Jraodz2.txt")
+        Assert.Equal("2024052602回東京08日 0111 20240526" & StrFont("t1", 40) & StrFont("w1", 40) & StrFont("u1", 40) &
+            StrFont("wd1", 40) & StrFont("ut1", 40) & StrFont("f1", 40) & StrFont("t3", 40) & Space(40), IO.File.ReadAllLines(odz & "Jraodds.txt").Single)
+    End Sub
+
+    <Fact>
+    Public Sub PatFilesFromOneMeeting()
+        ShowMeeting().Close()
+        Dim den As String = Header("1"), wak As String = Header("1") & "  " & "   1234567   2345678   3456789   7080900"
+        For h = 1 To 8
+            den &= "1" & h & h.ToString("00") & StrFont("ウマ" & h, 30) & StrFont("牡3", 6) & "480-  2" & StrFont("騎手" & h, 20) & "57.0" & StrFont("調教師", 30)
+            wak &= " " & h & h.ToString("00") & (h + 0.5).ToString("0.0").PadLeft(6) & "   1.1   1.5"
+        Next
+        den &= Space(10 * 101)
+        wak &= Space(10 * 21)
+        For w1 = 1 To 8
+            For w2 = w1 To 8
+                wak &= " " & w1 & " " & w2 & (w1 * 10 + w2).ToString("0.0").PadLeft(6)
+            Next
+        Next
+        IO.File.WriteAllText(odz & "2024\東京20240526R01.den", den & vbCrLf)
+        IO.File.WriteAllText(odz & "2024\東京20240526R01.wak", wak & Space(2) & vbCrLf)
+
+        For PatType = 0 To 3
+            App設定.PatPath = odz & "PAT" & PatType & "\"
+            Pat_Odds_Manual(PatType)
+            ' Course 5 (東京), day 8, race 1; race 2 has no files.
+            Assert.StartsWith("20240208011000芝  1600", IO.File.ReadAllText(PatPath & "DE-581.JRA"))
+            Assert.Contains(StrFont("ウマ8", 18) & StrFont("騎手8", 18), IO.File.ReadAllText(PatPath & "DE-581.JRA"))
+            Assert.Contains("080480", IO.File.ReadAllText(PatPath & "UT-581.JRA"))
+            Assert.Contains("東京2024020801", IO.File.ReadAllText(PatPath & "ZO-581.JRA"))
+            Assert.False(IO.File.Exists(PatPath & "DE-582.JRA"))
+        Next
     End Sub
 
 End Class

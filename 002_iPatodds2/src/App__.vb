@@ -94,6 +94,7 @@ Module App設定
 
         OdzPath = chkPath(appSettings.dirOdz)
         OldPath = chkPath(appSettings.dirOld)
+        PatPath = DirPath(appSettings.dirBet, "PAT")
         ' chkPath would give the bare application folder here. An unset odds folder instead
         ' defaults to its Odds subfolder and opens the settings dialog.
         If appSettings.dirOdz = "" Or appSettings.dirOdz = "\" Then

@@ -6,14 +6,14 @@ Option Compare Text
 ''' not overlap.
 ''' </summary>
 Public Class PAT50
-    Private Wak As pWak
-    Private Uma As pUma
-    Private Wide As pWide
-    Private Tan As pTan2
-    Private Fuk As pFuk3
-    Private Tan3 As pTan3
-    Private Den As pDen
-    Private Sei As pSei
+    Private Wak As pWak = オッズ読込.Wak
+    Private Uma As pUma = オッズ読込.Uma
+    Private Wide As pWide = オッズ読込.Wide
+    Private Tan As pTan2 = オッズ読込.Tan2
+    Private Fuk As pFuk3 = オッズ読込.Fuk
+    Private Tan3 As pTan3 = オッズ読込.Tan3
+    Private Den As pDen = オッズ読込.Den
+    Private Sei As pSei = オッズ読込.Sei
     Private i, j, k As Integer
     Private UmaData As String
     Private Odds As String

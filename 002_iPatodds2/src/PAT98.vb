@@ -6,14 +6,14 @@ Option Compare Text
 ''' </summary>
 Public Class PAT98
 
-    Dim Wak As pWak
-    Dim Uma As pUma
-    Dim Wide As pWide
-    Dim Tan As pTan2
-    Dim Fuk As pFuk3
-    Dim Tan3 As pTan3
-    Dim Den As pDen
-    Dim Sei As pSei
+    Dim Wak As pWak = オッズ読込.Wak
+    Dim Uma As pUma = オッズ読込.Uma
+    Dim Wide As pWide = オッズ読込.Wide
+    Dim Tan As pTan2 = オッズ読込.Tan2
+    Dim Fuk As pFuk3 = オッズ読込.Fuk
+    Dim Tan3 As pTan3 = オッズ読込.Tan3
+    Dim Den As pDen = オッズ読込.Den
+    Dim Sei As pSei = オッズ読込.Sei
     Dim i As Integer = 0
     Dim j As Integer = 0
     Dim k As Integer = 0

@@ -94,4 +94,11 @@ Module 関数
         Return i.ToString("00")
     End Function
 
+    ''' <summary>
+    ''' The venue's course code as one hex digit, for PAT file names: "東京" gives "5", "小倉" "A".
+    ''' </summary>
+    Public Function BabaNumHex(ByVal Baba As String) As String
+        Return Hex(Val(BabaNo_TohyoMax(Baba)))
+    End Function
+
 End Module

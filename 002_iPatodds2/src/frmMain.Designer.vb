@@ -22,6 +22,7 @@ Partial Class frmMain
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
         Me.SetMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.PayMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.PatMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip()
         Me.ToolStripComboBox6 = New System.Windows.Forms.ToolStripComboBox()
         Me.ToolStripComboBox7 = New System.Windows.Forms.ToolStripComboBox()
@@ -38,10 +39,14 @@ Partial Class frmMain
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu, Me.PatMenu})
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.SetMenu.Text = "設定"
         Me.PayMenu.Text = "払戻表示"
+        Me.PatMenu.Text = "PATファイル"
+        Me.PatMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {
+            New System.Windows.Forms.ToolStripMenuItem("PAT95"), New System.Windows.Forms.ToolStripMenuItem("PAT98"),
+            New System.Windows.Forms.ToolStripMenuItem("PAT50"), New System.Windows.Forms.ToolStripMenuItem("PAT60")})
         '
         'ToolStrip1
         '
@@ -92,6 +97,7 @@ Partial Class frmMain
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Friend WithEvents SetMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PayMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PatMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
     Friend WithEvents ToolStripComboBox6 As System.Windows.Forms.ToolStripComboBox
     Friend WithEvents ToolStripComboBox7 As System.Windows.Forms.ToolStripComboBox

@@ -48,4 +48,11 @@ Public Class frmMain
         frmPay.Show()
     End Sub
 
+    ''' <summary>
+    ''' The items run PAT95, PAT98, PAT50 and PAT60, Pat_Odds_Manual's PatType 0 to 3.
+    ''' </summary>
+    Private Sub PatMenu_DropDownItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles PatMenu.DropDownItemClicked
+        Pat_Odds_Manual(PatMenu.DropDownItems.IndexOf(e.ClickedItem))
+    End Sub
+
 End Class
