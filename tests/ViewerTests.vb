@@ -20,6 +20,7 @@ Public Class ViewerTests
 
     Private ReadOnly Main As frmMain
     Private ReadOnly Den As frmDen
+    Private ReadOnly Odz As String = IO.Path.Combine(IO.Path.GetTempPath(), "den" & Guid.NewGuid.ToString("N")) & "\"
 
     Private Shared Function F2(h As Integer) As String
         Return h.ToString("00")
@@ -43,14 +44,14 @@ Public Class ViewerTests
     Private Shared Sub WriteRace(f As String, r As Integer)
         Dim H = Enumerable.Range(1, 8)
         Dim Put = Sub(ext As String, x As String, w As Integer) IO.File.WriteAllText(f & ext, x.PadRight(w) & vbCrLf)
-        Dim Odz = Header(r, "0") & Space(22)
+        Dim Hd = Header(r, "0") & Space(22)
         Put(".wak", Header(r, "0") & Space(42) & String.Concat(From a In H Select a & F2(a) & N(T(a), 6) & N(T(a) / 3, 6) & N(T(a) / 2, 6)) & Space(210) &
             String.Concat(From a In H, b In H Where a <= b Select " " & a & "-" & b & If(a < b, N(T(a) * T(b) / 3, 6), Space(6))), 912)
-        Put(".uma", Odz & String.Concat(From a In H, b In H Where a < b Select " " & F2(a) & " " & F2(b) & N(T(a) * T(b) / 2, 6)), 1988)
-        Put(".wide", Odz & String.Concat(From a In H, b In H Where a < b Select " " & F2(a) & " " & F2(b) & N(T(a) * T(b) / 6, 6) & N(T(a) * T(b) / 4, 6)), 2906)
-        Put(".tan", Odz & String.Concat(From a In H, b In H Where a <> b Select " " & F2(a) & " " & F2(b) & N(T(a) * T(b) * 0.9 + T(a), 6)), 3824)
-        Put(".fuk3", Odz & String.Concat(From a In H, b In H, c In H Where a < b And b < c Select " " & F2(a) & " " & F2(b) & " " & F2(c) & N(T(a) * T(b) * T(c) / 50, 6)), 12392)
-        Put(".tan3", Odz & String.Concat(From a In H, b In H, c In H Where a <> b And b <> c And a <> c Select " " & F2(a) & " " & F2(b) & " " & F2(c) & N(T(a) * T(b) * T(c) / 10 + T(a) + T(b) / 2, 8)), 83384)
+        Put(".uma", Hd & String.Concat(From a In H, b In H Where a < b Select " " & F2(a) & " " & F2(b) & N(T(a) * T(b) / 2, 6)), 1988)
+        Put(".wide", Hd & String.Concat(From a In H, b In H Where a < b Select " " & F2(a) & " " & F2(b) & N(T(a) * T(b) / 6, 6) & N(T(a) * T(b) / 4, 6)), 2906)
+        Put(".tan", Hd & String.Concat(From a In H, b In H Where a <> b Select " " & F2(a) & " " & F2(b) & N(T(a) * T(b) * 0.9 + T(a), 6)), 3824)
+        Put(".fuk3", Hd & String.Concat(From a In H, b In H, c In H Where a < b And b < c Select " " & F2(a) & " " & F2(b) & " " & F2(c) & N(T(a) * T(b) * T(c) / 50, 6)), 12392)
+        Put(".tan3", Hd & String.Concat(From a In H, b In H, c In H Where a <> b And b <> c And a <> c Select " " & F2(a) & " " & F2(b) & " " & F2(c) & N(T(a) * T(b) * T(c) / 10 + T(a) + T(b) / 2, 8)), 83384)
         Put(".den", Header(r, " ") & String.Concat(From a In H Select "1" & a & F2(a) & StrFont(Bamei(r, a), 30) & StrFont("牡3", 6) & (470 + a) & "+  2" &
             StrFont(Kisi(a Mod 3), 20) & "57.0" & StrFont(Chok(a Mod 2), 30)), 1948)
         ' Results in finishing order, then the payout slots: 単, 複, 枠連 (none with 8 runners), 馬連,
@@ -63,15 +64,14 @@ Public Class ViewerTests
     End Sub
 
     Public Sub New()
-        Dim odz As String = IO.Path.Combine(IO.Path.GetTempPath(), "den" & Guid.NewGuid.ToString("N")) & "\"
-        IO.Directory.CreateDirectory(odz & "2024")
-        WriteRace(odz & "2024\東京20240526R01", 1)
-        WriteRace(odz & "2024\東京20240526R02", 2)
+        IO.Directory.CreateDirectory(Odz & "2024")
+        WriteRace(Odz & "2024\東京20240526R01", 1)
+        WriteRace(Odz & "2024\東京20240526R02", 2)
         IO.File.WriteAllText(AppPath() & "JraDen2.txt",
             "01,01,東京,02回,08日,2024/05/26,10:00,20240525,日,3歳未勝利,,,芝,1600,8,,x" & vbCrLf &
             "01,02,東京,02回,08日,2024/05/26,10:30,20240525,日,4歳以上1勝クラス,テスト特別,,ダート,1400,8,,x" & vbCrLf)
         App設定.appSettings = New SetConfing
-        App設定.OdzPath = odz
+        App設定.OdzPath = Odz
         PsCheck = False
 
         Main = Global.iPatodds2.My.MyProject.Forms.frmMain
@@ -84,6 +84,7 @@ Public Class ViewerTests
         Den.Close()
         Main.Close()
         IO.File.Delete(AppPath() & "JraDen2.txt")
+        IO.Directory.Delete(Odz, True)
     End Sub
 
     ' A click on row r of grid g, as the user makes it.
