@@ -340,7 +340,6 @@ Module JraOdz
 
             If S工iｽA_HTML_DOCU.All.Item(iA_BABA).TagName.ToLower = "img" Then
                 S工iｽA_足 = Trim(S工iｽA_HTML_DOCU.All.Item(iA_BABA).GetAttribute("src"))
-                ' The grade icons are only tested when the same src also names a race number.
                 If InStr(S工iｽA_足, "/JRADB/img/race_select/btn_race_num", CompareMethod.Text) <> 0 Then
                     If InStr(S工iｽA_足, "btn_race_num1", CompareMethod.Text) <> 0 Then
                         iA_RACE = 1
@@ -380,6 +379,7 @@ Module JraOdz
                     If InStr(S工iｽA_足, "btn_race_num12", CompareMethod.Text) <> 0 Then
                         iA_RACE = 12
                     End If
+                End If
                     If InStr(S工iｽA_足, "icon_grade_s_g1", CompareMethod.Text) <> 0 Then
                         JraDB(BabaNo).Grade(iA_RACE) = "G1"
                     End If
@@ -389,7 +389,6 @@ Module JraOdz
                     If InStr(S工iｽA_足, "icon_grade_s_g3", CompareMethod.Text) <> 0 Then
                         JraDB(BabaNo).Grade(iA_RACE) = "G3"
                     End If
-                End If
 
             End If
             '---------------------------------

@@ -209,10 +209,10 @@ Module JraPay
                 If .All(i).TagName = "TR" AndAlso (.All(i).GetAttribute("bgColor").ToLower = "#ffffff" Or .All(i).GetAttribute("bgColor").ToLower = "#e8ecf5") Then
                     MAX_SEISEKI = 0
                 End If
-                ' A specialRace paragraph starts a new race. j and Tokusyu are cleared so the
-                ' cells that follow are not taken as part of the previous race's last section.
+                ' A specialRace paragraph starts a new race. j, Tokusyu and the refund count are
+                ' cleared so the cells that follow are not taken as part of the previous race.
                 If .All(i).TagName.ToUpper = "P" AndAlso .All(i).GetAttribute("className") = "specialRace" Then
-                    j = 0 : Tokusyu = ""
+                    j = 0 : Tokusyu = "" : max_henkan = 0
                     KenTanslate = ArrayCSV(KenTanslate)                                                     '特殊レース
                     ' Commas are removed first, then Val reads the leading digits, so "11R..."
                     ' gives race 11. Races has slots 0 to 12.
@@ -723,9 +723,7 @@ Module JraPay
                                         Y4 = Y4 & StrMoji(Mojiretu.Trim, 6)
                                     End If
                                 Next j
-                                ' max_henkan is set to 0 only when PAY_INFO starts, never at a
-                                ' race heading, so refund slots keep counting across all races on
-                                ' the page. Henkan has slots up to 10.
+                                ' Henkan has slots up to 10.
                                 max_henkan = max_henkan + 1
                                 Races(RaceNo).Henkan(max_henkan) = Y4
                             Else

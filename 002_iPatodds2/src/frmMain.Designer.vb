@@ -22,6 +22,9 @@ Partial Class frmMain
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
         Me.SetMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.PayMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.OdzMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.PayGetMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.StopMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip()
         Me.ToolStripComboBox6 = New System.Windows.Forms.ToolStripComboBox()
         Me.ToolStripComboBox7 = New System.Windows.Forms.ToolStripComboBox()
@@ -38,10 +41,13 @@ Partial Class frmMain
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu, Me.OdzMenu, Me.PayGetMenu, Me.StopMenu})
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.SetMenu.Text = "設定"
         Me.PayMenu.Text = "払戻表示"
+        Me.OdzMenu.Text = "オッズ一覧"
+        Me.PayGetMenu.Text = "払戻取得"
+        Me.StopMenu.Text = "停止"
         '
         'ToolStrip1
         '
@@ -92,6 +98,9 @@ Partial Class frmMain
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Friend WithEvents SetMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PayMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OdzMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PayGetMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StopMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
     Friend WithEvents ToolStripComboBox6 As System.Windows.Forms.ToolStripComboBox
     Friend WithEvents ToolStripComboBox7 As System.Windows.Forms.ToolStripComboBox

@@ -48,4 +48,18 @@ Public Class frmMain
         frmPay.Show()
     End Sub
 
+    Private Sub OdzMenu_Click(sender As Object, e As EventArgs) Handles OdzMenu.Click
+        StopMode = False
+        GET_ODZ_JRA()
+    End Sub
+
+    Private Sub PayGetMenu_Click(sender As Object, e As EventArgs) Handles PayGetMenu.Click
+        StopMode = False
+        GET_PAY_JRA()
+    End Sub
+
+    Private Sub StopMenu_Click(sender As Object, e As EventArgs) Handles StopMenu.Click
+        StopMode = True
+    End Sub
+
 End Class

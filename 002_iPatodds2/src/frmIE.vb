@@ -1,0 +1,3 @@
+Public Class frmIE
+
+End Class
