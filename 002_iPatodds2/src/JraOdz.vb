@@ -245,6 +245,8 @@ Module JraOdz
             Next
             oDsWrit.Close()
             oDsWrit.Dispose()
+            ' The old-format odds index follows when the settings ask for it.
+            If appSettings.OldFile Then ODDS_INFO_MAKE()
         End If
         SA_TASTE = Nothing
         JraDB = Nothing
