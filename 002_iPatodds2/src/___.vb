@@ -37,7 +37,7 @@ Module 倶楽部
         Dim t As New Guid("0002DF01-0000-0000-C000-000000000046")
         ' A new browser is created for every login and released at the end of this routine, so
         ' HtmPost only works while this routine runs.
-        ie = Activator.CreateInstance(Runtime.InteropServices.Marshal.GetTypeFromCLSID(t))
+        ie = CreateObject("InternetExplorer.Application")
         ie.Visible = True
 
         postData = ""
@@ -120,10 +120,7 @@ Module 倶楽部
             End If
         End If
 
-        ' Releases the document and the browser. ie is set to Nothing, so any later use of it
-        ' fails at once instead of reaching a released object.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(Doc)
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(ie)
+        ' ie is set to Nothing, so any later use of it fails at once.
         ie = Nothing
         GC.Collect()
     End Sub
@@ -142,7 +139,7 @@ Module 倶楽部
 
         '投票用
         Dim t As New Guid("0002DF01-0000-0000-C000-000000000046")
-        ie = Activator.CreateInstance(Runtime.InteropServices.Marshal.GetTypeFromCLSID(t))
+        ie = CreateObject("InternetExplorer.Application")
         ie.Visible = True
 
         postData = ""

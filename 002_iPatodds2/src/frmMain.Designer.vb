@@ -27,6 +27,7 @@ Partial Class frmMain
         Me.OdzMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.PayGetMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.StopMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.IpatMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip()
         Me.ToolStripComboBox6 = New System.Windows.Forms.ToolStripComboBox()
         Me.ToolStripComboBox7 = New System.Windows.Forms.ToolStripComboBox()
@@ -43,7 +44,7 @@ Partial Class frmMain
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu, Me.PatMenu, Me.DenMenu, Me.OdzMenu, Me.PayGetMenu, Me.StopMenu})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu, Me.PatMenu, Me.DenMenu, Me.OdzMenu, Me.PayGetMenu, Me.StopMenu, Me.IpatMenu})
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.SetMenu.Text = "設定"
         Me.PayMenu.Text = "払戻表示"
@@ -52,6 +53,7 @@ Partial Class frmMain
         Me.OdzMenu.Text = "オッズ一覧"
         Me.PayGetMenu.Text = "払戻取得"
         Me.StopMenu.Text = "停止"
+        Me.IpatMenu.Text = "IPATログイン"
         Me.PatMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {
             New System.Windows.Forms.ToolStripMenuItem("PAT95"), New System.Windows.Forms.ToolStripMenuItem("PAT98"),
             New System.Windows.Forms.ToolStripMenuItem("PAT50"), New System.Windows.Forms.ToolStripMenuItem("PAT60")})
@@ -110,6 +112,7 @@ Partial Class frmMain
     Friend WithEvents OdzMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PayGetMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents StopMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents IpatMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
     Friend WithEvents ToolStripComboBox6 As System.Windows.Forms.ToolStripComboBox
     Friend WithEvents ToolStripComboBox7 As System.Windows.Forms.ToolStripComboBox

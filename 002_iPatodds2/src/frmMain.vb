@@ -73,4 +73,8 @@ Public Class frmMain
         StopMode = True
     End Sub
 
+    Private Sub IpatMenu_Click(sender As Object, e As EventArgs) Handles IpatMenu.Click
+        IPAT_LOGIN_IE()
+    End Sub
+
 End Class

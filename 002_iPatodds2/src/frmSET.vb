@@ -156,6 +156,7 @@ Public Class frmSET
                 Case Else
                     PatNum(i) = inf.PatNo3(i)
             End Select
+            inf.PatNum(i) = PatNum(i)
         Next
 
         Confing_Close()

@@ -2,7 +2,7 @@
 ' under Mono. It fetches each page over HTTP (a GET, or a POST of the bytes given) and parses it with
 ' HtmlAgilityPack. The hosts jra.jp and www.ipat.jra.go.jp are sent to the address in the
 ' environment variable JRA_SITE (e.g. http://127.0.0.1:8080), where the JRA site stand-in of
-' stubs/JraSite serves; the programs keep their URLs.
+' stubs/JraSite serves (IPAT's pages under /ipat/); the programs keep their URLs.
 
 Public Enum WebBrowserReadyState
     Uninitialized
@@ -30,7 +30,7 @@ Public Class WebBrowser
         _ReadyState = WebBrowserReadyState.Loading
         Dim url As New Uri(urlString)
         Dim site As String = Environment.GetEnvironmentVariable("JRA_SITE")
-        If site <> "" AndAlso (url.Host = "jra.jp" OrElse url.Host = "www.ipat.jra.go.jp") Then url = New Uri(New Uri(site), url.PathAndQuery)
+        If site <> "" AndAlso (url.Host = "jra.jp" OrElse url.Host = "www.ipat.jra.go.jp") Then url = New Uri(New Uri(site), If(url.Host = "jra.jp", "", "/ipat") & url.PathAndQuery)
         Dim html As String
         Try
             Using web As New Net.WebClient
@@ -104,7 +104,7 @@ Public Class HtmlElementCollection
 End Class
 
 Public Class HtmlElement
-    Private ReadOnly Node As HtmlNode
+    Friend ReadOnly Node As HtmlNode
 
     Friend Sub New(ByVal n As HtmlNode)
         Node = n

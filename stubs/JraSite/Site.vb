@@ -103,6 +103,7 @@ Module Site
             Dim c As HttpListenerContext = Listener.GetContext()
             Dim body As String = New IO.StreamReader(c.Request.InputStream).ReadToEnd()
             Dim html As String = Page(If(body.StartsWith("cname="), Mid(body, 7), ""))
+            If c.Request.Url.AbsolutePath.StartsWith("/ipat/") Then html = Ipat(Mid(c.Request.Url.AbsolutePath, 7), body)
             Dim b() As Byte = Text.Encoding.UTF8.GetBytes(html)
             c.Response.ContentType = "text/html; charset=UTF-8"
             c.Response.OutputStream.Write(b, 0, b.Length)
@@ -304,6 +305,32 @@ Module Site
         Next
         b.Add("</table>")
         Return Html("レース結果", b.ToArray)
+    End Function
+
+    Friend ReadOnly IpatPosts As New List(Of String)
+
+    ''' <summary>
+    ''' IPAT's sign-in pages, told apart by the path: the start page, the numbers' page, the notice
+    ''' page, then the menu. Each form carries the posted fields on; nothing is checked. The posts
+    ''' are kept in IpatPosts.
+    ''' </summary>
+    Private Function Ipat(ByVal path As String, ByVal body As String) As String
+        If body <> "" Then IpatPosts.Add(path & "?" & body)
+        Dim f As New Dictionary(Of String, String)
+        For Each kv As String In body.Split("&"c)
+            f(Split(kv, "=")(0)) = Mid(kv, InStr(kv, "=") + 1)
+        Next
+        Dim hid = Function(k() As String) String.Join("", k.Select(Function(x) "<input type=""hidden"" name=""" & x & """ value=""" & If(f.ContainsKey(x), f(x), "") & """>"))
+        Select Case path
+            Case "pw_080_i.cgi"
+                Return Html("IPAT", "<h1>ログイン</h1>", "<form name=""FORM1"">加入者番号 <input name=""i""></form>",
+                    "<form name=""FORM2"">暗証番号 <input type=""password"" name=""p""></form>",
+                    "<form name=""FORM3"">P-ARS番号 <input type=""password"" name=""r"">" & hid({"inetid", "uh", "g"}) & "</form>")
+            Case "pw_020_i.cgi"
+                If f.ContainsKey("i") Then Return Html("IPAT", "<h1>IPAT　お知らせ</h1>", "<form name=""FORM1"">" & hid({"inetid", "uh", "g", "u", "nm", "zj"}) & "</form>")
+                Return Html("IPAT", "<h1>IPAT　メニュー</h1>")
+        End Select
+        Return Html("IPAT", "<h1>ログイン</h1>", "<form name=""FORM1"">INET-ID <input name=""inetid"">" & hid({"uh", "g"}) & "</form>")
     End Function
 
 End Module
