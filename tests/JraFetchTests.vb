@@ -55,4 +55,168 @@ Public Class JraFetchTests
         IO.File.Delete(AppPath() & "Jraodz2.txt")
     End Sub
 
+    Private Shared ReadOnly R11 As Site.Race = Site.Meetings(0).Races(10)
+
+    ''' <summary>Loads a pool page of race 11 (1 単勝・複勝 .. 7 3連単); gives the race's file base.</summary>
+    Private Shared Function Race11(ByVal pool As Integer) As String
+        HtmPost("http://jra.jp/JRADB/accessO.html", "cname=pw15ou/0111" & pool)
+        Return App設定.OdzPath & "2019\中山20190105R11"
+    End Function
+
+    <Fact>
+    Public Sub MeetingInfoFetchWritesJraDen2AndDenFilesThatTheMainWindowShows()
+        Get_KAISAI()
+        Dim lines() As String = IO.File.ReadAllLines(AppPath() & "JraDen2.txt")
+        Assert.Equal(12, lines.Length)
+        Assert.Matches("^01,11,中山,01回,01日,2019/01/05,15:45,\d{8},土,,,,,,,,$", lines(10))
+
+        Dim frm = Global.iPatodds2.My.MyProject.Forms.frmMain
+        frm.Show()
+        Assert.Equal({"全馬場", "中山０１日 01/05 (土)"}, frm.CheckedListBox2.Items.Cast(Of String))
+        frm.ToolStripComboBox8.SelectedIndex = 1
+        Assert.Equal("×", frm.DataGridView1.Item(10, 7).Value)
+        frm.Close()
+
+        ' Registered, a race's line gets its details and entries key, and its .den the runners.
+        PsCheck = True
+        GET_DEN_JRA(1)
+        PsCheck = False
+        Assert.EndsWith(",土,4歳以上オープン,新春記念,G3,芝・右,2000,10,,pw01dde/0111", IO.File.ReadAllLines(AppPath() & "JraDen2.txt")(10))
+        Dim den As New pDen
+        den.Pat_Den(App設定.OdzPath & "2019\中山20190105R03")
+        Assert.Equal("07", den.Tosu)
+        Assert.Equal({"1", "カワセミ", "468", "0"}, {den.Syuso(3), den.Bamei(3), den.Batai(3), den.Syuso(2)})
+        IO.File.Delete(AppPath() & "JraDen2.txt")
+        IO.File.Delete(AppPath() & "Jraodz2.txt")
+    End Sub
+
+    <Fact>
+    Public Sub PadDockWithoutLicenceFetchesNoRace()
+        ' Between 17:30 and 19:00 PadDock stops after the meeting info, at other times every race
+        ' is gated: either way no odds or result file is written, whatever the clock.
+        Global.iPatodds2.My.MyProject.Forms.frmMain.Show()
+        PadDock(5)
+        Assert.True(IO.File.Exists(AppPath() & "JraDen2.txt"))
+        Assert.Empty(IO.Directory.GetFiles(App設定.OdzPath & "2019").Where(Function(f) Not f.EndsWith(".den")))
+        Global.iPatodds2.My.MyProject.Forms.frmMain.Close()
+        For Each f In {"JraDen2.txt", "Jraodz2.txt", "JraSei2.txt"}
+            IO.File.Delete(AppPath() & f)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AllModeMarksEveryChosenPoolOfOpenRaces()
+        KsSum = 1
+        ReDim KS(1)
+        KS(1).Initialize()
+        KS(1).Tosu(11) = "10頭"
+        OdzBaba = {True, False}
+        OdzRace(0) = True
+        OdzSiki(1) = True
+        PsCheck = True
+        Padock_Load_ALL()
+        PsCheck = False
+        OdzRace(0) = False
+        OdzSiki(1) = False
+        Assert.Equal({"○", "○", Nothing, "○"}, {Pdk(1).Odds(11, 2), Pdk(1).Odds(0, 0), Pdk(1).Odds(11, 1), Pdk(1).Odds(11, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub WinPlaceParserWritesWakLine()
+        Dim base As String = Race11(1)
+        Call New getTan().Get_Odds("cname=pw15ou/01112", StrFont("新春記念", 30) & StrFont("オープン", 26) & StrFont("G3", 10))
+        Dim w As New pWak
+        w.Pat_Odds(base)
+        Assert.Equal({"10", "1", "新春記念", "G3", "芝・右"}, {w.Tosu, w.Kakutei, w.Hondai, w.Joken, Trim(MidB(IO.File.ReadAllText(base & ".wak"), 96, 10))})
+        For Each h In R11.Runners
+            Assert.Equal(h.Odds.ToString("0.0"), Trim(w.Tan(h.No)))
+            Assert.Equal(Site.Range(R11, 2, h.No), Trim(w.FukL(h.No)) & "-" & Trim(w.FukH(h.No)))
+        Next
+        Assert.Equal(Site.Odds(R11, 3, "7-8").ToString("0.0"), Trim(w.Odds(7, 8)))
+        Assert.Equal(Site.Odds(R11, 3, "8-8").ToString("0.0"), Trim(w.Odds(8, 8)))
+    End Sub
+
+    <Fact>
+    Public Sub QuinellaParserWritesUmaLine()
+        Dim base As String = Race11(3)
+        Call New getUma().Get_Odds()
+        Dim u As New pUma
+        u.Pat_Odds(base)
+        For a = 1 To 10
+            For b = a + 1 To 10
+                Assert.Equal(Site.Odds(R11, 4, a & "-" & b).ToString("0.0"), Trim(u.Odds(b, a)))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub WideParserWritesWideLine()
+        Dim base As String = Race11(4)
+        Call New getWide().Get_Odds()
+        Dim u As New pWide
+        u.Pat_Odds(base)
+        For a = 1 To 10
+            For b = a + 1 To 10
+                Assert.Equal(Site.Range(R11, 5, a & "-" & b), Trim(u.WideL(a, b)) & "-" & Trim(u.WideH(a, b)))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ExactaParserWritesTanLine()
+        Dim base As String = Race11(5)
+        Call New getTan2().Get_Odds()
+        Dim u As New pTan2
+        u.Pat_Odds(base)
+        For a = 1 To 10
+            For b = 1 To 10
+                If a <> b Then Assert.Equal(Site.Odds(R11, 6, a & "-" & b).ToString("0.0"), Trim(u.Odds(a, b)))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TrioParserWritesFuk3Line()
+        Dim base As String = Race11(6)
+        Call New getFuk3().Get_Odds()
+        Dim u As New pFuk3
+        u.Pat_Odds(base)
+        For a = 1 To 10
+            For b = a + 1 To 10
+                For c = b + 1 To 10
+                    Assert.Equal(Site.Odds(R11, 7, a & "-" & b & "-" & c).ToString("0.0"), Trim(u.Odds(c, a, b)))
+                Next
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TrifectaParserWritesTan3Line()
+        Dim base As String = Race11(7)
+        Call New getTan3().Get_Odds()
+        Dim u As New pTan3
+        u.Pat_Odds(base)
+        For a = 1 To 10
+            For b = 1 To 10
+                For c = 1 To 10
+                    If a <> b AndAlso b <> c AndAlso a <> c Then Assert.Equal(Site.Odds(R11, 8, a & "-" & b & "-" & c).ToString("0.0"), Trim(u.Odds(a, b, c)))
+                Next
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ResultParserWritesSei2()
+        HtmPost("http://jra.jp/JRADB/accessS.html", "cname=pw01sde/0103")
+        Call New getSei().GET_SEI()
+        Dim s As New pSei
+        s.Pat_Sei(App設定.OdzPath & "2019\中山20190105R03")
+        Dim r As Site.Race = Site.Meetings(0).Races(2)
+        Assert.Equal({"1", "3", "カワセミ", "1:55.8", "1"}, {Trim(s.Chakujun(1)), Trim(s.UmaNo(1)), Trim(s.Bamei(1)), Trim(s.Chakusa(1)), s.Kakutei})
+        Assert.Equal({"3", (Site.Odds(r, 1, "3") * 100).ToString("#,0")}, {Trim(s.Tan(1)), Trim(s.TanPay(1))})
+        Dim w As String = Site.Winners(r, 8)(0)
+        Assert.Equal({w, (Site.Odds(r, 8, w) * 100).ToString("#,0")}, {Replace(s.Tan3(1), " ", ""), Trim(s.Tan3Pay(1))})
+        Assert.Equal("2", Trim(s.Henkan(1)))
+    End Sub
+
 End Class

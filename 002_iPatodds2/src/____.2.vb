@@ -241,6 +241,7 @@ Module パドック
 
                         For k = 0 To 6
                             If App設定.OdzSiki(k) And Run(k) Then
+                                Pdk(i).Odds(j, k + 1) = "○"
                             End If
                         Next
                     End If

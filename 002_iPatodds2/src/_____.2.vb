@@ -111,6 +111,7 @@ Module オッズ取得
         If AllOdz Or OdzOnly Or Fuku Then
             Pdk = Nothing
             ReDim Pdk(KsSum)
+            For i = 1 To KsSum : Pdk(i).Initialize() : Next
         End If
 
         Dim FuncItem(7) As String

@@ -22,6 +22,9 @@ Partial Class frmMain
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
         Me.SetMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.PayMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.KaisaiMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.PadDockMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.SeiMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.OdzMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.PayGetMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.StopMenu = New System.Windows.Forms.ToolStripMenuItem()
@@ -41,10 +44,13 @@ Partial Class frmMain
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu, Me.OdzMenu, Me.PayGetMenu, Me.StopMenu})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu, Me.KaisaiMenu, Me.PadDockMenu, Me.SeiMenu, Me.OdzMenu, Me.PayGetMenu, Me.StopMenu})
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.SetMenu.Text = "設定"
         Me.PayMenu.Text = "払戻表示"
+        Me.KaisaiMenu.Text = "開催情報"
+        Me.PadDockMenu.Text = "パドック"
+        Me.SeiMenu.Text = "成績取得"
         Me.OdzMenu.Text = "オッズ一覧"
         Me.PayGetMenu.Text = "払戻取得"
         Me.StopMenu.Text = "停止"
@@ -54,6 +60,7 @@ Partial Class frmMain
         Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripComboBox6, Me.ToolStripComboBox7, Me.ToolStripComboBox8})
         Me.ToolStrip1.Name = "ToolStrip1"
         Me.ToolStripComboBox6.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ToolStripComboBox6.Items.AddRange(New Object() {"パドック", "－", "成績", "－", "全て", "全オッズ", "複勝", "オッズのみ", "－", "発走前"})
         Me.ToolStripComboBox7.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.ToolStripComboBox7.Size = New System.Drawing.Size(50, 23)
         Me.ToolStripComboBox8.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
@@ -98,6 +105,9 @@ Partial Class frmMain
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Friend WithEvents SetMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PayMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents KaisaiMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PadDockMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SeiMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OdzMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PayGetMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents StopMenu As System.Windows.Forms.ToolStripMenuItem

@@ -12,6 +12,7 @@ Public Class frmMain
             ToolStripComboBox7.Items.Add(i.ToString)
         Next
         ToolStripComboBox7.SelectedIndex = 0
+        ToolStripComboBox6.SelectedIndex = 0
 
         With DataGridView1
             .ColumnCount = 12
@@ -48,6 +49,22 @@ Public Class frmMain
         frmPay.Show()
     End Sub
 
+    Private Sub KaisaiMenu_Click(sender As Object, e As EventArgs) Handles KaisaiMenu.Click
+        StopMode = False
+        Get_KAISAI()
+        KAISAI_FILE()
+    End Sub
+
+    Private Sub PadDockMenu_Click(sender As Object, e As EventArgs) Handles PadDockMenu.Click
+        StopMode = False
+        PadDock(ToolStripComboBox6.SelectedIndex)
+    End Sub
+
+    Private Sub SeiMenu_Click(sender As Object, e As EventArgs) Handles SeiMenu.Click
+        StopMode = False
+        GET_SEI_JRA(1)
+    End Sub
+
     Private Sub OdzMenu_Click(sender As Object, e As EventArgs) Handles OdzMenu.Click
         StopMode = False
         GET_ODZ_JRA()
@@ -60,6 +77,7 @@ Public Class frmMain
 
     Private Sub StopMenu_Click(sender As Object, e As EventArgs) Handles StopMenu.Click
         StopMode = True
+        StopJra = True
     End Sub
 
 End Class

@@ -1,19 +1,233 @@
 Option Compare Text
 
-' The page parsers of the odds fetch (パドック holds one of each).
+''' <summary>
+''' Reads the race page loaded in frmIE: its heading and the cells of a class, for the page parsers
+''' below and GET_DEN_JRA, and writes the race's files.
+''' </summary>
+Module 頁解析
+
+    ''' <summary>The venue named in a text such as "1回中山1日".</summary>
+    Function BabaName(ByVal Yomi As String) As String
+        For Each Baba As String In {"札幌", "函館", "福島", "新潟", "東京", "中山", "中京", "京都", "阪神", "小倉"}
+            If InStr(Yomi, Baba) <> 0 Then Return Baba
+        Next
+        Return ""
+    End Function
+
+    ''' <summary>The td cells of a class, in page order.</summary>
+    Function Cells(ByVal Cls As String) As List(Of HtmlElement)
+        Dim Td As HtmlElementCollection = frmIE.WebBrowser1.Document.GetElementsByTagName("td")
+        Dim C As New List(Of HtmlElement)
+        For i As Integer = 0 To Td.Count - 1
+            If Td(i).GetAttribute("className") = Cls Then C.Add(Td(i))
+        Next
+        Return C
+    End Function
+
+    ''' <summary>The texts of the td cells of a class, in page order.</summary>
+    Function Texts(ByVal Cls As String) As List(Of String)
+        Return Cells(Cls).Select(Function(E) Trim(E.InnerText)).ToList
+    End Function
+
+    ''' <summary>The grade ("G1".."G3") of a race_name cell's icon, or "".</summary>
+    Function GradeIcon(ByVal E As HtmlElement) As String
+        Dim i As Integer = InStr(E.InnerHtml, "icon_grade_s_g")
+        Return If(i = 0, "", "G" & Mid(E.InnerHtml, i + 14, 1))
+    End Function
+
+    ''' <summary>
+    ''' The 132-byte heading of a race's files, from the race heading on the page: venue, race,
+    ''' runners, 回, 日, odds time, "1" for final odds, hondai66 (title 30, conditions 26, grade 10
+    ''' bytes; from the page when Nothing), distance, course, weather, going, start.
+    ''' </summary>
+    Function Head(ByVal hondai66 As String) As String
+        Dim Kai As String = Texts("kaisai")(0)
+        Dim Baba As String = BabaName(Kai)
+        Dim Start As String = Texts("time")(0)
+        Dim Dt As String = Texts("date")(0)
+        Dim OddsTime As String = Texts("odds_time")(0)
+        Dim Kakutei As Boolean = InStr(OddsTime, "確定") <> 0
+        If hondai66 Is Nothing Then
+            Dim Nm() As String = Split(Cells("race_name")(0).InnerText, vbCrLf)
+            hondai66 = StrFont(Left(Trim(Nm(0)), 15), 30) & StrFont(Left(Trim(Nm(Nm.Length - 1)), 13), 26) & StrFont(GradeIcon(Cells("race_name")(0)), 10)
+        End If
+        Return StrFont(Baba, 4) & Val(Texts("race_num")(0)).ToString("00") & Val(Texts("tosu")(0)).ToString("00") &
+            Val(Kai).ToString("00") & Val(Mid(Kai, InStr(Kai, Baba) + 2)).ToString("00") &
+            CDate(Left(Dt, InStr(Dt, "日"))).ToString("yyyyMMdd") & Replace(If(Kakutei, Start, Left(OddsTime, 5)), ":", "") & If(Kakutei, "1", "0") &
+            hondai66 & StrFont(Replace(Replace(Texts("dist")(0), "メートル", ""), ",", ""), 4) & StrFont(Texts("course")(0), 10) &
+            StrFont(Texts("weather")(0), 8) & StrFont(Texts("going")(0), 12) & StrFont(Start, 5) & Space(2)
+    End Function
+
+    ''' <summary>The page's odds by combination ("1-2"), from its combo and odds cells.</summary>
+    Function OddsTable() As Dictionary(Of String, String)
+        Dim K As List(Of String) = Texts("combo"), O As List(Of String) = Texts("odds")
+        Dim D As New Dictionary(Of String, String)
+        For i As Integer = 0 To K.Count - 1
+            D(K(i)) = O(i)
+        Next
+        Return D
+    End Function
+
+    ''' <summary>
+    ''' One slot of Size bytes: a space, the numbers in format Fmt joined by "-", then the
+    ''' combination's odds (a "low-high" range as two) fitted to Width bytes each.
+    ''' </summary>
+    Function Slot(ByVal D As Dictionary(Of String, String), ByVal Fmt As String, ByVal Width As Integer, ByVal Size As Integer, ByVal ParamArray No() As Integer) As String
+        Dim O As String = Nothing
+        Dim S As String = " " & String.Join("-", No.Select(Function(n) n.ToString(Fmt)))
+        If D.TryGetValue(String.Join("-", No), O) Then
+            For Each V As String In Split(O, "-")
+                S &= StrMoji(V, Width)
+            Next
+        End If
+        Return S & Space(Size - LenB(S))
+    End Function
+
+    ''' <summary>
+    ''' Writes a line, padded to Size bytes, to the race's file OdzPath\yyyy\venue yyyyMMdd R nn Ext
+    ''' named from the line's heading: appended to the odds files, replacing .den and .sei2.
+    ''' </summary>
+    Sub Append(ByVal Ext As String, ByVal Line As String, ByVal Size As Integer, ByVal Add As Boolean)
+        Dim Dir As String = OdzPath & MidB(Line, 13, 4) & "\"
+        MakePathAux(Dir)
+        Dim Sw As New IO.StreamWriter(Dir & Trim(MidB(Line, 1, 4)) & MidB(Line, 13, 8) & "R" & MidB(Line, 5, 2) & Ext, Add, System.Text.Encoding.Default)
+        Sw.Write(Line & Space(Size - LenB(Line)) & vbCrLf)
+        Sw.Close()
+    End Sub
+
+End Module
+
+' The page parsers of the odds fetch (パドック holds one of each). Each reads the page loaded in
+' frmIE and appends a line to the race's file in the layout its reader (pWak, pUma ...) reads.
 Public Class getTan
+    ''' <summary>
+    ''' A .wak line from the win/place page: heading, votes, 18 runner slots, then the 36 bracket
+    ''' pairs of the 枠連 page, posted first unless postWak is the bare "cname=".
+    ''' </summary>
+    Public Sub Get_Odds(ByVal postWak As String, ByVal hondai66 As String)
+        Dim Line As String = Head(hondai66)
+        Dim Hyo As List(Of String) = Texts("vote")
+        Dim Wak As List(Of String) = Texts("waku"), No As List(Of String) = Texts("umaban")
+        Dim Tan As List(Of String) = Texts("odds_tan"), Fuk As List(Of String) = Texts("odds_fuku")
+        Dim Body As String = ""
+        For i As Integer = 0 To No.Count - 1
+            Dim F() As String = Split(Fuk(i) & "-", "-")
+            Body &= StrFont(Wak(i), 1) & Val(No(i)).ToString("00") & StrMoji(If(Tan(i) = "取消", "ﾄﾘｹｼ", Tan(i)), 6) & StrMoji(F(0), 6) & StrMoji(F(1), 6)
+        Next
+        Body &= Space(378 - LenB(Body))
+        Dim WakHyo As String = ""
+        Dim D As New Dictionary(Of String, String)
+        If postWak <> "cname=" Then
+            HtmPost("http://jra.jp/JRADB/accessO.html", postWak)
+            D = OddsTable()
+            WakHyo = Texts("vote")(0)
+        End If
+        For w1 As Integer = 1 To 8
+            For w2 As Integer = w1 To 8
+                Body &= Slot(D, "0", 6, 10, w1, w2)
+            Next
+        Next
+        Append(".wak", Line & StrMoji(Hyo(0), 10) & StrMoji(Hyo(1), 10) & StrMoji(WakHyo, 10) & Space(10) & Body, 912, True)
+    End Sub
 End Class
 Public Class getWak
 End Class
 Public Class getUma
+    ''' <summary>A .uma line from the 馬連 page: heading, votes, then the pairs (1,2), (1,3) .. of the runners.</summary>
+    Public Sub Get_Odds()
+        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
+        Dim D As Dictionary(Of String, String) = OddsTable()
+        For a As Integer = 1 To Val(MidB(Line, 7, 2))
+            For b As Integer = a + 1 To Val(MidB(Line, 7, 2))
+                Line &= Slot(D, "00", 6, 12, a, b)
+            Next
+        Next
+        Append(".uma", Line, 1988, True)
+    End Sub
 End Class
 Public Class getWide
+    ''' <summary>A .wide line from the ワイド page: as .uma, each pair with its low and high odds.</summary>
+    Public Sub Get_Odds()
+        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
+        Dim D As Dictionary(Of String, String) = OddsTable()
+        For a As Integer = 1 To Val(MidB(Line, 7, 2))
+            For b As Integer = a + 1 To Val(MidB(Line, 7, 2))
+                Line &= Slot(D, "00", 6, 18, a, b)
+            Next
+        Next
+        Append(".wide", Line, 2906, True)
+    End Sub
 End Class
 Public Class getTan2
+    ''' <summary>A .tan line from the 馬単 page: ordered pairs (1,2) .. (1,T), (2,1), (2,3) ..</summary>
+    Public Sub Get_Odds()
+        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
+        Dim D As Dictionary(Of String, String) = OddsTable()
+        For a As Integer = 1 To Val(MidB(Line, 7, 2))
+            For b As Integer = 1 To Val(MidB(Line, 7, 2))
+                If a <> b Then Line &= Slot(D, "00", 6, 12, a, b)
+            Next
+        Next
+        Append(".tan", Line, 3824, True)
+    End Sub
 End Class
 Public Class getFuk3
+    ''' <summary>A .fuk3 line from the 3連複 page: the triples a &lt; b &lt; c in order.</summary>
+    Public Sub Get_Odds()
+        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
+        Dim D As Dictionary(Of String, String) = OddsTable()
+        Dim T As Integer = Val(MidB(Line, 7, 2))
+        For a As Integer = 1 To T
+            For b As Integer = a + 1 To T
+                For c As Integer = b + 1 To T
+                    Line &= Slot(D, "00", 6, 15, a, b, c)
+                Next
+            Next
+        Next
+        Append(".fuk3", Line, 12392, True)
+    End Sub
 End Class
 Public Class getTan3
+    ''' <summary>A .tan3 line from the 3連単 page: the ordered triples in order.</summary>
+    Public Sub Get_Odds()
+        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
+        Dim D As Dictionary(Of String, String) = OddsTable()
+        Dim T As Integer = Val(MidB(Line, 7, 2))
+        For a As Integer = 1 To T
+            For b As Integer = 1 To T
+                For c As Integer = 1 To T
+                    If a <> b AndAlso b <> c AndAlso a <> c Then Line &= Slot(D, "00", 8, 17, a, b, c)
+                Next
+            Next
+        Next
+        Append(".tan3", Line, 83384, True)
+    End Sub
 End Class
 Public Class getSei
+    ''' <summary>
+    ''' The race's .sei2 from its result page: heading with the final flag at 131, 18 finishing rows
+    ''' (place, bracket, number, name, time), then the payouts of 単勝 複勝 枠連 馬連 馬単 ワイド 3連複
+    ''' 3連単 and the refunds, in .pay2's slots.
+    ''' </summary>
+    Public Sub GET_SEI()
+        Dim Line As String = MidB(Head(Nothing), 1, 130) & "1"
+        Dim Place As List(Of String) = Texts("place"), Wak As List(Of String) = Texts("waku"), No As List(Of String) = Texts("umaban")
+        Dim Horse As List(Of String) = Texts("horse"), Time As List(Of String) = Texts("result_time")
+        For i As Integer = 0 To No.Count - 1
+            Line &= Space(2) & StrMoji(If(Val(Place(i)) = 0, "", Place(i)), 2) & StrMoji(Wak(i), 2) & StrMoji(No(i), 2) & StrFont(Horse(i), 30) & StrFont(Time(i), 12)
+        Next
+        Line &= Space(1031 - LenB(Line))
+        Dim Pool As List(Of String) = Texts("pool"), Combo As List(Of String) = Texts("combo"), Pay As List(Of String) = Texts("pay")
+        For Each P As String In {"単勝,3,13", "複勝,5,13", "枠連,3,15", "馬連,3,15", "馬単,6,15", "ワイド,9,15", "３連複,5,17", "３連単,9,17", "返還,9,15"}
+            Dim F() As String = P.Split(","c)
+            Dim S As String = ""
+            For i As Integer = 0 To Pool.Count - 1
+                If Pool(i) = F(0) Then
+                    S &= If(F(0) = "返還", StrFont(Combo(i), 15), " " & String.Join("", Combo(i).Split("-"c).Select(Function(n) StrMoji(n, 2))) & StrMoji(Replace(Pay(i), "円", ""), 10))
+                End If
+            Next
+            Line &= S & Space(CInt(F(1)) * CInt(F(2)) - LenB(S))
+        Next
+        Append(".sei2", Line, 1823, False)
+    End Sub
 End Class

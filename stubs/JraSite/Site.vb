@@ -23,11 +23,15 @@ Module Site
         Function Finisher(ByVal place As Integer) As Runner
             Return Runners.Find(Function(h) h.Place = place)
         End Function
+        ''' <summary>枠連 is sold with more than 8 starters.</summary>
+        Function WakuSold() As Boolean
+            Return Field.Count > 8
+        End Function
     End Class
 
     Class Meeting
         Public No, Kai, Nichi As Integer
-        Public Baba As String
+        Public Baba, Tenki, Jotai As String
         Public Day As Date
         Public Races As New List(Of Race)
         Function Name() As String
@@ -73,7 +77,7 @@ Module Site
             Dim f() As String = line.Split(","c)
             Select Case f(0)
                 Case "M"
-                    Meetings.Add(New Meeting With {.No = CInt(f(1)), .Kai = CInt(f(2)), .Baba = f(3), .Nichi = CInt(f(4)), .Day = Date.Parse(f(5))})
+                    Meetings.Add(New Meeting With {.No = CInt(f(1)), .Kai = CInt(f(2)), .Baba = f(3), .Nichi = CInt(f(4)), .Day = Date.Parse(f(5)), .Tenki = f(6), .Jotai = f(7)})
                 Case "R"
                     Meetings.Last.Races.Add(New Race With {.No = CInt(f(1)), .Start = f(2), .Title = f(3), .Joken = f(4), .Grade = f(5), .Course = f(6), .Kyori = f(7)})
                 Case "H"
@@ -120,15 +124,21 @@ Module Site
     Function Page(ByVal cname As String) As String
         Dim n As String = Mid(cname, InStr(cname, "/") + 1)
         Dim m As Meeting = Meetings.Find(Function(x) x.No = Val(Left(n, 2)))
+        Dim r As Race = If(m Is Nothing, Nothing, m.Races.Find(Function(x) x.No = Val(Mid(n, 3, 2))))
         Select Case Left(cname, InStr(cname & "/", "/") - 1)
+            Case "pw01dli00" : Return Menu("D", "pw01drl", "出馬表")
+            Case "pw01drl" : Return DenRaces(m)
+            Case "pw01dde" : Return DenRace(m, r)
+            Case "pw15ou" : Return OddsPage(m, r, CInt(Val(Mid(n, 5, 1))))
+            Case "pw01sde" : Return SeiRace(m, r)
             Case "pw15oli00" : Return OddsMenu()
             Case "pw15orl" : Return OddsRaces(m)
             Case "pw01hli00" : Return PayMenu()
             Case "pw01hde" : Return PayDay(m)
-            Case "pw01sli00" : Return SeiMenu()
+            Case "pw01sli00" : Return Menu("S", "pw01srl", "レース結果")
             Case "pw01srl" : Return SeiRaces(m)
         End Select
-        Return Html("JRA", "<ul class=""menu"">",
+        Return Html("JRA", "<ul class=""menu"">", "<li>" & Act("D", "pw01dli00/F3", "出馬表") & "</li>",
             "<li>" & Act("O", "pw15oli00/6D", "オッズ") & "</li>",
             "<li>" & Act("S", "pw01sli00/AF", "レース結果") & "</li>",
             "<li>" & Act("H", "pw01hli00/03", "払戻金") & "</li>", "</ul>")
@@ -170,7 +180,7 @@ Module Site
         For Each r In m.Races
             b.Add("<tr><th>" & RaceImg(r) & "</th><td class=""time"">" & r.Start & "</td>" & RaceName(r) & "<td><ul class=""btn_list"">")
             For t = 0 To 6
-                b.Add("<li class=""" & cls(t) & """>" & Act("O", Key("pw15ou", m, r.No, t + 1), lbl(t)) & "</li>")
+                If t <> 1 OrElse r.WakuSold Then b.Add("<li class=""" & cls(t) & """>" & Act("O", Key("pw15ou", m, r.No, t + 1), lbl(t)) & "</li>")
             Next
             b.Add("</ul></td></tr>")
         Next
@@ -270,6 +280,7 @@ Module Site
             b.Add("</table>")
             b.Add("<table class=""pay"">")
             For t = 1 To 8
+                If t = 3 AndAlso Not r.WakuSold Then Continue For
                 Dim w() As String = Winners(r, t)
                 b.Add("<tr><td class=""header7"">" & pool(t) & "</td><td>" & String.Join("<br>", w) & "</td><td>" &
                     String.Join("<br>", w.Select(Function(k) (Odds(r, t, k) * 100).ToString("#,0") & "円")) & "</td><td>" &
@@ -285,13 +296,14 @@ Module Site
         Return Html("払戻金", b.ToArray)
     End Function
 
-    Private Function SeiMenu() As String
-        Dim b As New List(Of String) From {"<h1>レース結果</h1>", "<ul class=""kaisai"">"}
+    ''' <summary>The meetings of the week, for the entries (D) or the results (S).</summary>
+    Private Function Menu(ByVal page As String, ByVal kind As String, ByVal title As String) As String
+        Dim b As New List(Of String) From {"<h1>" & title & "</h1>", "<ul class=""kaisai"">"}
         For Each m In Meetings
-            b.Add("<li>" & Act("S", Key("pw01srl", m), m.Name) & "</li>")
+            b.Add("<li>" & Act(page, Key(kind, m), m.Name) & "</li>")
         Next
         b.AddRange({"</ul>", "<h2>重賞レース結果</h2>", "<h2>過去のレース結果</h2>"})
-        Return Html("レース結果", b.ToArray)
+        Return Html(title, b.ToArray)
     End Function
 
     Private Function SeiRaces(ByVal m As Meeting) As String
@@ -301,6 +313,106 @@ Module Site
             b.Add("<tr><th>" & RaceImg(r) & Act("S", Key("pw01sde", m, r.No), "結果") & "</th>" & RaceName(r) &
                 "<td class=""dist"">" & CInt(r.Kyori).ToString("#,0") & "メートル</td><td class=""course"">" & r.Course & "</td><td class=""num"">" &
                 r.Field.Count & "頭</td><td>" & Act("O", Key("pw15ou", m, r.No, 1), "オッズ") & "</td></tr>")
+        Next
+        b.Add("</table>")
+        Return Html("レース結果", b.ToArray)
+    End Function
+
+    Private Function Dist(ByVal r As Race) As String
+        Return "<td class=""dist"">" & CInt(r.Kyori).ToString("#,0") & "メートル</td><td class=""course"">" & r.Course & "</td>"
+    End Function
+
+    ''' <summary>The race's heading on its entries, odds and result pages.</summary>
+    Private Function RaceHead(ByVal m As Meeting, ByVal r As Race) As String
+        Return "<table class=""race_header""><tr><td class=""kaisai"">" & m.Name & "</td><td class=""race_num"">" & r.No & "R</td><td class=""date"">" &
+            m.DayText & "</td><td class=""time"">" & r.Start & "</td>" & RaceName(r) & Dist(r) & "<td class=""weather"">" & m.Tenki & "</td><td class=""going"">" &
+            m.Jotai & "</td><td class=""tosu"">" & r.Runners.Count & "頭</td><td class=""odds_time"">" & If(r.Finisher(1) Is Nothing, Now.ToString("HH:mm") & "現在", "確定") & "</td></tr></table>"
+    End Function
+
+    Private Function DenRaces(ByVal m As Meeting) As String
+        Dim b As New List(Of String) From {"<h1>出馬表</h1>", "<ul class=""kaisai""><li class=""current"">" & m.Name & "</li></ul>",
+            "<h2>" & m.DayText & "</h2>", "<table class=""race_select"">"}
+        For Each r In m.Races
+            b.Add("<tr><th>" & RaceImg(r) & Act("D", Key("pw01dde", m, r.No), "出馬表") & "</th><td class=""time"">" & r.Start & "</td>" & RaceName(r) & Dist(r) &
+                "<td class=""num"">" & r.Runners.Count & "頭</td><td class=""henko"">" & String.Join(" ", r.Runners.Where(Function(h) h.Odds = 0).Select(Function(h) h.No & "番取消")) & "</td></tr>")
+        Next
+        b.Add("</table>")
+        Return Html("出馬表", b.ToArray)
+    End Function
+
+    Private Function DenRace(ByVal m As Meeting, ByVal r As Race) As String
+        Dim b As New List(Of String) From {"<h1>出馬表</h1>", RaceHead(m, r), "<table class=""syutsuba"">"}
+        For Each h In r.Runners
+            b.Add("<tr><td class=""waku"">" & h.Wak & "</td><td class=""umaban"">" & h.No & "</td><td class=""horse"">" & h.Name & "</td><td class=""age"">" & h.SexAge &
+                "</td><td class=""weight"">" & If(h.Odds = 0, "取消", h.Weight & "(" & h.Change & ")") & "</td><td class=""jockey"">" & h.Jockey & "</td><td class=""carried"">" & h.Carried &
+                "</td><td class=""trainer"">" & h.Trainer & "</td></tr>")
+        Next
+        b.Add("</table>")
+        Return Html("出馬表", b.ToArray)
+    End Function
+
+    ''' <summary>Votes of a pool: each combination's chance times its odds, in units of 10,000.</summary>
+    Function Votes(ByVal r As Race, ByVal t As Integer) As String
+        Dim d As Dictionary(Of String, Double) = Chances(r, t)
+        Return Int(d.Keys.Sum(Function(k) d(k) * Odds(r, t, k, d)) * 10000).ToString("#,0")
+    End Function
+
+    ''' <summary>Low and high odds of a place or wide combination.</summary>
+    Function Range(ByVal r As Race, ByVal t As Integer, ByVal k As String, Optional ByVal d As Dictionary(Of String, Double) = Nothing) As String
+        Dim o As Double = Odds(r, t, k, d)
+        Return o.ToString("0.0") & "-" & (Int(o * 15) / 10).ToString("0.0")
+    End Function
+
+    ''' <summary>
+    ''' A race's odds page of one pool (1 単勝・複勝, 2 枠連, 3 馬連, 4 ワイド, 5 馬単, 6 3連複, 7 3連単),
+    ''' with the tabs of the other pools.
+    ''' </summary>
+    Private Function OddsPage(ByVal m As Meeting, ByVal r As Race, ByVal t As Integer) As String
+        Dim lbl() As String = {"", "単勝・複勝", "枠連", "馬連", "ワイド", "馬単", "3連複", "3連単"}
+        Dim b As New List(Of String) From {"<h1>オッズ " & lbl(t) & "</h1>", RaceHead(m, r), "<ul class=""nav pills mt10"">"}
+        For p = 1 To 7
+            If p <> 2 OrElse r.WakuSold Then b.Add("<li>" & Act("O", Key("pw15ou", m, r.No, p), lbl(p)) & "</li>")
+        Next
+        b.Add("</ul>")
+        If t = 1 Then
+            Dim d As Dictionary(Of String, Double) = Chances(r, 2)
+            b.Add("<table class=""vote""><tr><th>単勝</th><td class=""vote"">" & Votes(r, 1) & "</td><th>複勝</th><td class=""vote"">" & Votes(r, 2) & "</td></tr></table>")
+            b.Add("<table class=""tanpuku"">")
+            For Each h In r.Runners
+                b.Add("<tr><td class=""waku"">" & h.Wak & "</td><td class=""umaban"">" & h.No & "</td><td class=""horse"">" & h.Name & "</td><td class=""odds_tan"">" &
+                    If(h.Odds = 0, "取消</td><td class=""odds_fuku"">", h.Odds.ToString("0.0") & "</td><td class=""odds_fuku"">" & Range(r, 2, h.No, d)) & "</td></tr>")
+            Next
+        Else
+            Dim d As Dictionary(Of String, Double) = Chances(r, t + 1)
+            b.Add("<table class=""vote""><tr><th>" & lbl(t) & "</th><td class=""vote"">" & Votes(r, t + 1) & "</td></tr></table>")
+            b.Add("<table class=""odds"">")
+            For Each k In d.Keys.OrderBy(Function(x) x.Split("-"c).Aggregate(0, Function(a, n) a * 100 + CInt(n)))
+                b.Add("<tr><td class=""combo"">" & k & "</td><td class=""odds"">" & If(t = 4, Range(r, 5, k, d), Odds(r, t + 1, k, d).ToString("0.0")) & "</td></tr>")
+            Next
+        End If
+        b.Add("</table>")
+        Return Html("オッズ", b.ToArray)
+    End Function
+
+    ''' <summary>A race's result: the finishing order, then one row per winning combination and refund.</summary>
+    Private Function SeiRace(ByVal m As Meeting, ByVal r As Race) As String
+        Dim pool() As String = {"", "単勝", "複勝", "枠連", "馬連", "ワイド", "馬単", "３連複", "３連単"}
+        Dim b As New List(Of String) From {"<h1>レース結果</h1>", RaceHead(m, r), "<table class=""result"">"}
+        For Each h In r.Runners.OrderBy(Function(x) If(x.Place = 0, 99, x.Place))
+            b.Add("<tr><td class=""place"">" & If(h.Place = 0, "取消", h.Place.ToString) & "</td><td class=""waku"">" & h.Wak & "</td><td class=""umaban"">" & h.No &
+                "</td><td class=""horse"">" & h.Name & "</td><td class=""result_time"">" & h.Time & "</td></tr>")
+        Next
+        b.Add("</table>")
+        b.Add("<table class=""pay"">")
+        For t = 1 To 8
+            If t = 3 AndAlso Not r.WakuSold Then Continue For
+            For Each k In Winners(r, t)
+                b.Add("<tr><td class=""pool"">" & pool(t) & "</td><td class=""combo"">" & k & "</td><td class=""pay"">" & (Odds(r, t, k) * 100).ToString("#,0") &
+                    "円</td><td class=""ninki"">" & Ninki(r, t, k) & "番人気</td></tr>")
+            Next
+        Next
+        For Each h In r.Runners.Where(Function(x) x.Odds = 0)
+            b.Add("<tr><td class=""pool"">返還</td><td class=""combo"">" & h.No & "</td><td class=""pay""></td><td class=""ninki""></td></tr>")
         Next
         b.Add("</table>")
         Return Html("レース結果", b.ToArray)
