@@ -136,72 +136,45 @@ Public Class JraFetchTests
         Assert.Equal(Site.Odds(R11, 3, "8-8").ToString("0.0"), Trim(w.Odds(8, 8)))
     End Sub
 
-    <Fact>
-    Public Sub QuinellaParserWritesUmaLine()
-        Dim base As String = Race11(3)
-        Call New getUma().Get_Odds()
-        Dim u As New pUma
-        u.Pat_Odds(base)
-        For a = 1 To 10
-            For b = a + 1 To 10
-                Assert.Equal(Site.Odds(R11, 4, a & "-" & b).ToString("0.0"), Trim(u.Odds(b, a)))
-            Next
-        Next
-    End Sub
-
-    <Fact>
-    Public Sub WideParserWritesWideLine()
-        Dim base As String = Race11(4)
-        Call New getWide().Get_Odds()
-        Dim u As New pWide
-        u.Pat_Odds(base)
-        For a = 1 To 10
-            For b = a + 1 To 10
-                Assert.Equal(Site.Range(R11, 5, a & "-" & b), Trim(u.WideL(a, b)) & "-" & Trim(u.WideH(a, b)))
-            Next
-        Next
-    End Sub
-
-    <Fact>
-    Public Sub ExactaParserWritesTanLine()
-        Dim base As String = Race11(5)
-        Call New getTan2().Get_Odds()
-        Dim u As New pTan2
-        u.Pat_Odds(base)
-        For a = 1 To 10
-            For b = 1 To 10
-                If a <> b Then Assert.Equal(Site.Odds(R11, 6, a & "-" & b).ToString("0.0"), Trim(u.Odds(a, b)))
-            Next
-        Next
-    End Sub
-
-    <Fact>
-    Public Sub TrioParserWritesFuk3Line()
-        Dim base As String = Race11(6)
-        Call New getFuk3().Get_Odds()
-        Dim u As New pFuk3
-        u.Pat_Odds(base)
-        For a = 1 To 10
-            For b = a + 1 To 10
-                For c = b + 1 To 10
-                    Assert.Equal(Site.Odds(R11, 7, a & "-" & b & "-" & c).ToString("0.0"), Trim(u.Odds(c, a, b)))
-                Next
-            Next
-        Next
-    End Sub
-
-    <Fact>
-    Public Sub TrifectaParserWritesTan3Line()
-        Dim base As String = Race11(7)
-        Call New getTan3().Get_Odds()
-        Dim u As New pTan3
-        u.Pat_Odds(base)
-        For a = 1 To 10
-            For b = 1 To 10
-                For c = 1 To 10
-                    If a <> b AndAlso b <> c AndAlso a <> c Then Assert.Equal(Site.Odds(R11, 8, a & "-" & b & "-" & c).ToString("0.0"), Trim(u.Odds(a, b, c)))
-                Next
-            Next
+    ' Pools 3 馬連, 4 ワイド, 5 馬単, 6 3連複, 7 3連単: every combination the site shows reads back.
+    <Theory>
+    <InlineData(3)>
+    <InlineData(4)>
+    <InlineData(5)>
+    <InlineData(6)>
+    <InlineData(7)>
+    Public Sub PoolParserWritesTheLineItsReaderReads(ByVal pool As Integer)
+        Dim base As String = Race11(pool)
+        Dim read As Func(Of Integer(), String) = Nothing
+        Select Case pool
+            Case 3
+                Call New getUma().Get_Odds()
+                Dim u As New pUma
+                u.Pat_Odds(base)
+                read = Function(n) u.Odds(n(1), n(0))
+            Case 4
+                Call New getWide().Get_Odds()
+                Dim u As New pWide
+                u.Pat_Odds(base)
+                read = Function(n) Trim(u.WideL(n(0), n(1))) & "-" & Trim(u.WideH(n(0), n(1)))
+            Case 5
+                Call New getTan2().Get_Odds()
+                Dim u As New pTan2
+                u.Pat_Odds(base)
+                read = Function(n) u.Odds(n(0), n(1))
+            Case 6
+                Call New getFuk3().Get_Odds()
+                Dim u As New pFuk3
+                u.Pat_Odds(base)
+                read = Function(n) u.Odds(n(2), n(0), n(1))
+            Case 7
+                Call New getTan3().Get_Odds()
+                Dim u As New pTan3
+                u.Pat_Odds(base)
+                read = Function(n) u.Odds(n(0), n(1), n(2))
+        End Select
+        For Each k In Site.Chances(R11, pool + 1).Keys
+            Assert.Equal(If(pool = 4, Site.Range(R11, 5, k), Site.Odds(R11, pool + 1, k).ToString("0.0")), Trim(read(k.Split("-"c).Select(Function(x) CInt(x)).ToArray)))
         Next
     End Sub
 

@@ -84,6 +84,22 @@ Module 頁解析
     End Function
 
     ''' <summary>
+    ''' Appends the line of the pool page loaded: heading, the pool's votes, then a slot of Size bytes
+    ''' (odds of Width bytes) for each K of the runners, in order: ascending, or every order when
+    ''' Ordered, so (1,2), (1,3) .. or (1,2), (1,3) .. (2,1), (2,3) ..
+    ''' </summary>
+    Sub PoolOdds(ByVal Ext As String, ByVal K As Integer, ByVal Ordered As Boolean, ByVal Width As Integer, ByVal Size As Integer, ByVal LineSize As Integer)
+        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
+        Dim D As Dictionary(Of String, String) = OddsTable()
+        Dim T As Integer = Val(MidB(Line, 7, 2))
+        Dim C As IEnumerable(Of Integer()) = {New Integer() {}}
+        For n As Integer = 1 To K
+            C = C.SelectMany(Function(p) Enumerable.Range(1, T).Where(Function(x) Not p.Contains(x) AndAlso (Ordered OrElse p.Length = 0 OrElse x > p.Last)).Select(Function(x) p.Concat({x}).ToArray))
+        Next
+        Append(Ext, Line & String.Concat(C.Select(Function(p) Slot(D, "00", Width, Size, p))), LineSize, True)
+    End Sub
+
+    ''' <summary>
     ''' Writes a line, padded to Size bytes, to the race's file OdzPath\yyyy\venue yyyyMMdd R nn Ext
     ''' named from the line's heading: appended to the odds files, replacing .den and .sei2.
     ''' </summary>
@@ -133,74 +149,33 @@ End Class
 Public Class getWak
 End Class
 Public Class getUma
-    ''' <summary>A .uma line from the 馬連 page: heading, votes, then the pairs (1,2), (1,3) .. of the runners.</summary>
+    ''' <summary>A .uma line from the 馬連 page.</summary>
     Public Sub Get_Odds()
-        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
-        Dim D As Dictionary(Of String, String) = OddsTable()
-        For a As Integer = 1 To Val(MidB(Line, 7, 2))
-            For b As Integer = a + 1 To Val(MidB(Line, 7, 2))
-                Line &= Slot(D, "00", 6, 12, a, b)
-            Next
-        Next
-        Append(".uma", Line, 1988, True)
+        PoolOdds(".uma", 2, False, 6, 12, 1988)
     End Sub
 End Class
 Public Class getWide
-    ''' <summary>A .wide line from the ワイド page: as .uma, each pair with its low and high odds.</summary>
+    ''' <summary>A .wide line from the ワイド page: each pair with its low and high odds.</summary>
     Public Sub Get_Odds()
-        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
-        Dim D As Dictionary(Of String, String) = OddsTable()
-        For a As Integer = 1 To Val(MidB(Line, 7, 2))
-            For b As Integer = a + 1 To Val(MidB(Line, 7, 2))
-                Line &= Slot(D, "00", 6, 18, a, b)
-            Next
-        Next
-        Append(".wide", Line, 2906, True)
+        PoolOdds(".wide", 2, False, 6, 18, 2906)
     End Sub
 End Class
 Public Class getTan2
-    ''' <summary>A .tan line from the 馬単 page: ordered pairs (1,2) .. (1,T), (2,1), (2,3) ..</summary>
+    ''' <summary>A .tan line from the 馬単 page.</summary>
     Public Sub Get_Odds()
-        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
-        Dim D As Dictionary(Of String, String) = OddsTable()
-        For a As Integer = 1 To Val(MidB(Line, 7, 2))
-            For b As Integer = 1 To Val(MidB(Line, 7, 2))
-                If a <> b Then Line &= Slot(D, "00", 6, 12, a, b)
-            Next
-        Next
-        Append(".tan", Line, 3824, True)
+        PoolOdds(".tan", 2, True, 6, 12, 3824)
     End Sub
 End Class
 Public Class getFuk3
-    ''' <summary>A .fuk3 line from the 3連複 page: the triples a &lt; b &lt; c in order.</summary>
+    ''' <summary>A .fuk3 line from the 3連複 page.</summary>
     Public Sub Get_Odds()
-        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
-        Dim D As Dictionary(Of String, String) = OddsTable()
-        Dim T As Integer = Val(MidB(Line, 7, 2))
-        For a As Integer = 1 To T
-            For b As Integer = a + 1 To T
-                For c As Integer = b + 1 To T
-                    Line &= Slot(D, "00", 6, 15, a, b, c)
-                Next
-            Next
-        Next
-        Append(".fuk3", Line, 12392, True)
+        PoolOdds(".fuk3", 3, False, 6, 15, 12392)
     End Sub
 End Class
 Public Class getTan3
-    ''' <summary>A .tan3 line from the 3連単 page: the ordered triples in order.</summary>
+    ''' <summary>A .tan3 line from the 3連単 page.</summary>
     Public Sub Get_Odds()
-        Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
-        Dim D As Dictionary(Of String, String) = OddsTable()
-        Dim T As Integer = Val(MidB(Line, 7, 2))
-        For a As Integer = 1 To T
-            For b As Integer = 1 To T
-                For c As Integer = 1 To T
-                    If a <> b AndAlso b <> c AndAlso a <> c Then Line &= Slot(D, "00", 8, 17, a, b, c)
-                Next
-            Next
-        Next
-        Append(".tan3", Line, 83384, True)
+        PoolOdds(".tan3", 3, True, 8, 17, 83384)
     End Sub
 End Class
 Public Class getSei
