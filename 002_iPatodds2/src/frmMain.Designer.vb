@@ -25,6 +25,8 @@ Partial Class frmMain
         Me.KaisaiMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.PadDockMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.SeiMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.PatMenu = New System.Windows.Forms.ToolStripMenuItem()
+        Me.DenMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.OdzMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.PayGetMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.StopMenu = New System.Windows.Forms.ToolStripMenuItem()
@@ -44,16 +46,21 @@ Partial Class frmMain
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu, Me.KaisaiMenu, Me.PadDockMenu, Me.SeiMenu, Me.OdzMenu, Me.PayGetMenu, Me.StopMenu})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SetMenu, Me.PayMenu, Me.PatMenu, Me.DenMenu, Me.KaisaiMenu, Me.PadDockMenu, Me.SeiMenu, Me.OdzMenu, Me.PayGetMenu, Me.StopMenu})
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.SetMenu.Text = "設定"
         Me.PayMenu.Text = "払戻表示"
+        Me.PatMenu.Text = "PATファイル"
+        Me.DenMenu.Text = "オッズビュア"
         Me.KaisaiMenu.Text = "開催情報"
         Me.PadDockMenu.Text = "パドック"
         Me.SeiMenu.Text = "成績取得"
         Me.OdzMenu.Text = "オッズ一覧"
         Me.PayGetMenu.Text = "払戻取得"
         Me.StopMenu.Text = "停止"
+        Me.PatMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {
+            New System.Windows.Forms.ToolStripMenuItem("PAT95"), New System.Windows.Forms.ToolStripMenuItem("PAT98"),
+            New System.Windows.Forms.ToolStripMenuItem("PAT50"), New System.Windows.Forms.ToolStripMenuItem("PAT60")})
         '
         'ToolStrip1
         '
@@ -108,6 +115,8 @@ Partial Class frmMain
     Friend WithEvents KaisaiMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PadDockMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SeiMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PatMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DenMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OdzMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PayGetMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents StopMenu As System.Windows.Forms.ToolStripMenuItem
