@@ -3,8 +3,9 @@ Imports iPatodds2
 Imports JraSite
 
 ' The fetches run against the JRA site stand-in, started here on a free port; the browser stand-in
-' reaches it through JRA_SITE. GET_PAY_JRA and GET_ODZ_JRA check no clock.
+' reaches it through JRA_SITE. Of the routines run here only PadDock checks the clock (see its test).
 Public Class JraFetchTests
+    Implements IDisposable
 
     Private Shared ReadOnly Url As String = Site.Start(0)
 
@@ -13,6 +14,10 @@ Public Class JraFetchTests
         App設定.appSettings = New SetConfing
         App設定.OdzPath = IO.Path.Combine(IO.Path.GetTempPath(), "jra" & Guid.NewGuid.ToString("N")) & "\"
         PsCheck = False
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If IO.Directory.Exists(App設定.OdzPath) Then IO.Directory.Delete(App設定.OdzPath, True)
     End Sub
 
     <Fact>
