@@ -54,23 +54,6 @@ Public Class IPatoddsTests
     End Sub
 
     <Fact>
-    Public Sub LegacyTextFilesFromOneMeeting()
-        ShowMeeting().Close()
-        App設定.OldPath = odz
-        KAISAI_INFO_MAKE()
-        Assert.Equal({"02回東京08日20240526(日)20240525天候:         芝:           ダート:       "}, IO.File.ReadAllLines(odz & "Jrainfo.txt"))
-        Dim time As String = IO.File.ReadAllLines(odz & "Jratime.txt").Single
-        Assert.StartsWith("第02回  東京競馬  第08日  (日)       天候:", time)
-        Assert.EndsWith("12R10:00 08締切 " & Space(30), time)
-
-        IO.File.WriteAllText(AppPath() & "Jraodz2.txt", "01,11,東京,02回,08日,2024/05/26,15:40,202405261540,日,オープン,テスト特別,G1,t1,w1,u1,wd1,ut1,f1,t3" & vbCrLf)
-        ODDS_INFO_MAKE()
-        IO.File.Delete(AppPath() & "Jraodz2.txt")
-        Assert.Equal("2024052602回東京08日 0111 20240526" & StrFont("t1", 40) & StrFont("w1", 40) & StrFont("u1", 40) &
-            StrFont("wd1", 40) & StrFont("ut1", 40) & StrFont("f1", 40) & StrFont("t3", 40) & Space(40), IO.File.ReadAllLines(odz & "Jraodds.txt").Single)
-    End Sub
-
-    <Fact>
     Public Sub PatFilesFromOneMeeting()
         ShowMeeting().Close()
         Dim den As String = Header("1"), wak As String = Header("1") & "  " & "   1234567   2345678   3456789   7080900"

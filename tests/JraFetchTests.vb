@@ -96,6 +96,26 @@ Public Class JraFetchTests
     End Sub
 
     <Fact>
+    Public Sub MeetingInfoFetchWritesTheOldFormatFilesWhenAsked()
+        App設定.appSettings.OldFile = True
+        App設定.OldPath = App設定.OdzPath
+        Dim frm = Global.iPatodds2.My.MyProject.Forms.frmMain
+        frm.Show()
+        Get_KAISAI()
+        frm.Close()
+        Assert.Equal({"01回中山01日20190105(土)" & Today.ToString("yyyyMMdd") & "天候:         芝:           ダート:       "},
+            IO.File.ReadAllLines(OldPath & "Jrainfo.txt"))
+        Dim time As String = IO.File.ReadAllLines(OldPath & "Jratime.txt").Single
+        Assert.StartsWith("第01回  中山競馬  第01日  (土)       天候:", time)
+        Assert.EndsWith("12R16:20 00締切 " & Space(30), time)
+        Dim odds() As String = IO.File.ReadAllLines(OldPath & "Jraodds.txt")
+        Assert.Equal(12, odds.Length)
+        Assert.Equal("2019010501回中山01日 0111 20190105" & Space(320), odds(10))
+        IO.File.Delete(AppPath() & "JraDen2.txt")
+        IO.File.Delete(AppPath() & "Jraodz2.txt")
+    End Sub
+
+    <Fact>
     Public Sub PadDockWithoutLicenceFetchesNoRace()
         ' Between 17:30 and 19:00 PadDock stops after the meeting info, at other times every race
         ' is gated: either way no odds or result file is written, whatever the clock.

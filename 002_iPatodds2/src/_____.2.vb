@@ -20,6 +20,12 @@ Module オッズ取得
 
         frmMain.Text = "開催情報。。。"
         GET_DEN_JRA(1)
+        ' The old-format meeting files follow, from the meetings just fetched, when the settings
+        ' ask for them.
+        If appSettings.OldFile Then
+            KAISAI_FILE()
+            KAISAI_INFO_MAKE()
+        End If
 
         frmMain.Text = "パドック読込中。。。"
         frmMain.ToolStripStatusLabel5.Text = ""
