@@ -27,7 +27,7 @@ Module App設定
         OdzPath = chkPath(appSettings.dirJra)
         xlsPath = chkPath(appSettings.dirXLS)
 
-        If OdzPath = "" Or OdzPath = "\" Or Not IO.Directory.Exists(OdzPath) Then
+        If appSettings.dirJra = "" Or appSettings.dirJra = "\" Or Not IO.Directory.Exists(OdzPath) Then
             If IO.File.Exists(受渡.AppPath() & "iPatodds2.ini.config") Then
                 Dim xmlDoc As New System.Xml.XmlDocument
                 ' Disables external entity and DTD resolution while reading the other tool's
@@ -41,7 +41,7 @@ Module App設定
                 frmSet.ShowDialog()
             End If
         End If
-        If xlsPath = "" Or xlsPath = "\" Then
+        If appSettings.dirXLS = "" Or appSettings.dirXLS = "\" Then
             frmSet.ShowDialog()
         End If
 

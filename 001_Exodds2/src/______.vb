@@ -59,7 +59,7 @@ Module シートオッズ
 
                     Wak.Pat_Odds(FilName & ".wak")
                     Uma.Pat_Odds(FilName & ".uma")
-                    Wide.Pat_Odds(FilName & ".wide")
+                    Wide.Pat_Odds(FilName)
                     Tan2.Pat_Odds(FilName & ".tan")
                     Fuk3.Pat_Odds(FilName & ".fuk3")
                     Tan3.Pat_Odds(FilName & ".tan3")

@@ -3,7 +3,6 @@
 Imports System
 Imports System.Math
 Imports System.Array
-Imports System.String
 
 #End Region
 

@@ -548,9 +548,9 @@ Public Class pWak
                 wkWak = ""
                 Select Case i
                     Case 1
-                        TanSort(pUma).Odds = OddsSort(j, 1).ToString
-                        TanSort(pUma).Uma1 = intVal(OddsSort(j, 4).ToString)
-                        TanSort(pUma).Wak1 = intVal(OddsSort(j, 5).ToString)
+                        Me.TanSort(pUma).Odds = OddsSort(j, 1).ToString
+                        Me.TanSort(pUma).Uma1 = intVal(OddsSort(j, 4).ToString)
+                        Me.TanSort(pUma).Wak1 = intVal(OddsSort(j, 5).ToString)
                         SM1(1) = Val(OddsSort(j, 1))
                         ' Sisu = next runner's odds ÷ this runner's odds in sorted order, e.g. 2.0
                         ' then 3.5 gives "1.75". The last runner, and pairs involving the 1000
@@ -559,7 +559,7 @@ Public Class pWak
                             If SM1(1) >= 1 And SM1(1) < 1000 Then
                                 SM1(2) = Val(OddsSort(j + 1, 1))
                                 If SM1(2) > 1 And SM1(2) < 1000 Then
-                                    TanSort(pUma).Sisu = (SM1(2) / SM1(1)).ToString("0.00")
+                                    Me.TanSort(pUma).Sisu = (SM1(2) / SM1(1)).ToString("0.00")
                                 End If
                             End If
                         End If

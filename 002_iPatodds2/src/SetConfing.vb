@@ -53,6 +53,7 @@ Public Class SetConfing
     Public Property dirBet As String = ""
     Public Property dirLog As String = ""   '2014-07-06 dir3分追加
     Public Property dirXls As String = ""   '2015-04-07 dir3分追加
+    Public Property dirJra As String = ""
 
     '閾
     Public Property PatNumber As Integer = 0

@@ -96,6 +96,53 @@ Public Class pWide
         End If
     End Sub
 
+    ''' <summary>
+    ''' Loads every line of the file Yomi (full name, extension included) for KS_READ, which takes
+    ''' 1 to Count(); element 0 stays empty.
+    ''' </summary>
+    Sub KS_OPEN(ByVal Yomi As String)
+        k = 0
+        kz = 0
+        strOdds = Nothing
+        OdzFile = False
+        If IO.File.Exists(Yomi) Then
+            Dim sR As New IO.StreamReader(Yomi, System.Text.Encoding.Default)
+            DenText = sR.ReadToEnd()
+            ' Counts CR-separated pieces, less one when the text ends with CRLF.
+            kz = DenText.Split(vbCr).Length
+            If DenText.EndsWith(vbCrLf) Then
+                kz = kz - 1
+            End If
+            ReDim Preserve strOdds(kz)
+            sR.Close()
+            sR = New IO.StreamReader(Yomi, System.Text.Encoding.Default)
+            Do Until sR.EndOfStream
+                k = k + 1
+                strOdds(k) = sR.ReadLine
+            Loop
+            sR.Close()
+            OdzFile = True
+        End If
+    End Sub
+
+    Sub KS_READ(ByVal Index As Integer)
+        If OdzFile Then
+            strData = strOdds(Index)
+            DenBaba = MidB(strData, 1, 12)
+            DenDate = MidB(strData, 13, 12)
+            DenText = MidB(strData, 25, 128)
+            OdzText = MidB(strData, 153, 2754)
+            t = intVal(Tosu())
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The line count after KS_OPEN; Pat_Odds and Odds_Ninki_Sort overwrite it.
+    ''' </summary>
+    Function Count() As Integer
+        Return kz
+    End Function
+
     Function FileExists() As Boolean
         Return OdzFile
     End Function
@@ -236,6 +283,13 @@ Public Class pWide
             retText = "G2"
         ElseIf washi = "G3 ｵｰﾌﾟﾝ" Then
             retText = "G3"
+        End If
+        Return retText
+    End Function
+    Function OddsTimeSeries() As String
+        retText = ""
+        If OdzFile Then
+            retText = Hour() & ":" & Minute()
         End If
         Return retText
     End Function

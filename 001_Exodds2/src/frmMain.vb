@@ -1,0 +1,39 @@
+Public Class frmMain
+
+    ''' <summary>
+    ''' Lists the races of OdzPath\year\, one item per .wak file whose race date (from the file
+    ''' name, e.g. 東京20240526R11) lies between the from and to month/day.
+    ''' </summary>
+    Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
+        Dim Wak As New pWak
+        Dim Race As New List(Of ListViewItem)
+        Dim Kikan() As String = {ToolStripComboBox1.Text & ToolStripComboBox2.Text, ToolStripComboBox3.Text & ToolStripComboBox4.Text}
+        Dim Folder As String = OdzPath & NumericUpDown1.Value & "\"
+
+        ListView1.Items.Clear()
+        If Not IO.Directory.Exists(Folder) Then Exit Sub
+
+        For Each FilName In IO.Directory.GetFiles(Folder, "*.wak")
+            Dim Base As String = IO.Path.GetFileNameWithoutExtension(FilName)
+            If Mid(Base, 7, 4) >= Kikan(0) And Mid(Base, 7, 4) <= Kikan(1) Then
+                Wak.Pat_Odds(FilName)
+                Race.Add(New ListViewItem({Base.Substring(0, 10), Wak.Race, Mid(Base, 3, 8), Base, Wak.Kaiji & "回" & Wak.Nichi & "日",
+                    Wak.Label, Wak.Sara & " " & Wak.Joken, Mid(Base, 3, 8) & BabaNo_TohyoMax(Wak.Baba) & Wak.Race}))
+            End If
+        Next
+        ListView1.Items.AddRange(Race.OrderBy(Function(x) x.SubItems(7).Text).ToArray())
+    End Sub
+
+    Private Sub ToolStripButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click
+        Excel_JRA_Odds()
+    End Sub
+
+    Private Sub ToolStripButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click
+        Excel_JRA_Odds_RTD()
+    End Sub
+
+    Private Sub ToolStripButton4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton4.Click
+        frmSet.ShowDialog()
+    End Sub
+
+End Class
