@@ -76,19 +76,17 @@ Module シートオッズ
                         Call Sheet_Odds(CInt(Wak.Race))
                         ' xlRange holds the last cell touched by the grids. The 枠連 grid always
                         ' assigns it, so it is set whenever Sheet_Odds returns.
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(xlRange)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(xlRange) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(xlRange)
 
                         xlApp.ScreenUpdating = True
                     End If
 
-                    ' A save happens only when the next list item, checked or not, has a different
-                    ' FilName, so consecutive items sharing one are saved together. The last item
-                    ' never reaches this check.
-                    If i < Fukusu Then
-                        If FilName <> OdzPath & NenGa & "\" & .Item(i + 1).SubItems(3).Text Then
-                            '保存
-                            xlApp.ActiveWorkbook.Save()
-                        End If
+                    ' A save happens when the next list item, checked or not, has a different
+                    ' FilName, so consecutive items sharing one are saved together, and after the
+                    ' last item.
+                    If i = Fukusu OrElse FilName <> OdzPath & NenGa & "\" & .Item(i + 1).SubItems(3).Text Then
+                        '保存
+                        xlApp.ActiveWorkbook.Save()
                     End If
 
                     ' Unchecking marks the race as written, so a second run skips it.
@@ -408,9 +406,8 @@ Module シートオッズ
 
                 For i = 1 To 9
 
-                    ' This test uses the untrimmed value, unlike the payout checks, so an entry of
-                    ' only spaces still takes a row. Refund rows get no amount in AB.
-                    If Sei.Henkan(i) <> "" Then
+                    ' Refund rows get no amount in AB.
+                    If Trim(Sei.Henkan(i)) <> "" Then
                         k = k + 1
                         .Range("Z" & k + 3).Value = "返還"
                         .Range("AA" & k + 3).Value = Trim(Sei.Henkan(i))
