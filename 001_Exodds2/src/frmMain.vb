@@ -2,7 +2,8 @@ Public Class frmMain
 
     ''' <summary>
     ''' Lists the races of OdzPath\year\, one item per .wak file whose race date (from the file
-    ''' name, e.g. 東京20240526R11) lies between the from and to month/day.
+    ''' name, e.g. 東京20240526R11) lies between the from and to month/day. A range that runs
+    ''' into January (12/15 to 01/15) takes this year's races from its start on.
     ''' </summary>
     Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
         Dim Wak As New pWak
@@ -15,7 +16,7 @@ Public Class frmMain
 
         For Each FilName In IO.Directory.GetFiles(Folder, "*.wak")
             Dim Base As String = IO.Path.GetFileNameWithoutExtension(FilName)
-            If Mid(Base, 7, 4) >= Kikan(0) And Mid(Base, 7, 4) <= Kikan(1) Then
+            If Mid(Base, 7, 4) >= Kikan(0) And (Mid(Base, 7, 4) <= Kikan(1) Or Kikan(0) > Kikan(1)) Then
                 Wak.Pat_Odds(FilName)
                 Race.Add(New ListViewItem({Base.Substring(0, 10), Wak.Race, Mid(Base, 3, 8), Base, Wak.Kaiji & "回" & Wak.Nichi & "日",
                     Wak.Label, Wak.Sara & " " & Wak.Joken, Mid(Base, 3, 8) & BabaNo_TohyoMax(Wak.Baba) & Wak.Race}))

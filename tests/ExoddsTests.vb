@@ -1,0 +1,166 @@
+Imports Xunit
+Imports Exodds2
+
+Public Class ExoddsTests
+    Implements IDisposable
+
+    ' Forms left to the finalizer stop the runner under Mono.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Global.Exodds2.My.MyProject.Forms.frmMain.Dispose()
+        Global.Exodds2.My.MyProject.Forms.frmSet.Dispose()
+    End Sub
+
+    Private Shared Function TempDir() As String
+        Dim d As String = IO.Path.Combine(IO.Path.GetTempPath(), "exo" & Guid.NewGuid.ToString("N")) & "\"
+        IO.Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    ' Odds right-aligned in w bytes; horse numbers " 01-02-03" as the pair and triple slots hold them.
+    Private Shared Function O(x As Double, Optional w As Integer = 6) As String
+        Return StrMoji(x.ToString("0.0"), w)
+    End Function
+    Private Shared Function P(ParamArray u() As Integer) As String
+        Return " " & String.Join("-", u.Select(Function(x) x.ToString("00")))
+    End Function
+
+    ' Bytes 1-130 of every race file: 8 runners, snapshot s at 15:00 or 15:40, not final.
+    Private Shared Function Head(base As String, s As Integer) As String
+        Return StrFont(Left(base, 2), 4) & Right(base, 2) & "080212" & Mid(base, 3, 8) & If(s = 1, "1500", "1540") & "0" &
+            StrFont("日本ダービー", 30) & StrFont("サラ系３歳", 26) & StrFont("G1 ｵｰﾌﾟﾝ", 10) & "2400" & StrFont("芝", 10) &
+            StrFont("晴", 8) & StrFont("良", 12) & "15:40"
+    End Function
+
+    ' The eight files of race base (e.g. 東京20240526R11) with two snapshot lines each. Odds tell
+    ' their horses and snapshot: pair 1-2 is 12.s, triple 1-2-3 is 123.s, wide high adds 100.
+    Private Shared Sub WriteRace(folder As String, base As String)
+        Dim r = Enumerable.Range(1, 8)
+        Dim Body As New Dictionary(Of String, Func(Of Integer, String)) From {
+            {".wak", Function(s) Space(42) & String.Concat(r.Select(Function(i) i & i.ToString("00") & O(i + s / 10) & O(1 + i / 10) & O(2 + i / 10))).PadRight(378) &
+                String.Concat(From a In r From b In r Where a <= b Select " " & a & "-" & b & O(10 * a + b + s / 10)).PadRight(362)},
+            {".uma", Function(s) Space(22) & String.Concat(From a In r From b In r Where a < b Select P(a, b) & O(10 * a + b + s / 10)).PadRight(1836)},
+            {".wide", Function(s) Space(22) & String.Concat(From a In r From b In r Where a < b Select P(a, b) & O(10 * a + b + s / 10) & O(100 + 10 * a + b + s / 10)).PadRight(2754)},
+            {".tan", Function(s) Space(22) & String.Concat(From a In r From b In r Where a <> b Select P(a, b) & O(10 * a + b + s / 10)).PadRight(3672)},
+            {".fuk3", Function(s) Space(22) & String.Concat(From a In r From b In r From c In r Where a < b And b < c Select P(a, b, c) & O(100 * a + 10 * b + c + s / 10)).PadRight(12240)},
+            {".tan3", Function(s) Space(22) & String.Concat(From a In r From b In r From c In r Where a <> b And b <> c And a <> c Select P(a, b, c) & O(100 * a + 10 * b + c + s / 10, 8)).PadRight(83232)},
+            {".den", Function(s) String.Concat(r.Select(Function(i) "1" & i & i.ToString("00") & StrFont("ウマ" & i, 30) & "牡3   480+2  " & StrFont("騎手" & i, 20) & "57.0" & StrFont("調教師" & i, 30))) & Space(1010)},
+            {".sei2", Function(s) "1" & String.Concat(r.Select(Function(i) "  " & i.ToString("00") & i.ToString("00") & i.ToString("00") & StrFont("ウマ" & i, 30) & "2:24.0      ")) & Space(500) &
+                (P(1) & StrMoji("210", 10)).PadRight(149) & (" 0102" & StrMoji("1,230", 10)).PadRight(355) & (" 010203" & StrMoji("12,340", 10)).PadRight(288)}}
+        For Each f In Body
+            IO.File.WriteAllText(folder & base & f.Key, String.Concat({1, 2}.Select(Function(s) Head(base, s) & f.Value(s) & vbCrLf)))
+        Next
+    End Sub
+
+    ' Three races under OdzPath\2024\, the main window set up by Main, the list filled for 05/26.
+    Private Shared Function Start() As frmMain
+        OdzPath = TempDir()
+        xlsPath = TempDir()
+        IO.Directory.CreateDirectory(OdzPath & "2024")
+        For Each base In {"東京20240525R11", "東京20240526R01", "東京20240526R11"}
+            WriteRace(OdzPath & "2024\", base)
+        Next
+        オープン.Main()
+        Dim frm = Global.Exodds2.My.MyProject.Forms.frmMain
+        frm.Show()
+        frm.NumericUpDown1.Value = 2024
+        frm.ToolStripComboBox1.SelectedIndex = 5
+        frm.ToolStripComboBox2.SelectedIndex = 26
+        frm.ToolStripComboBox3.SelectedIndex = 5
+        frm.ToolStripComboBox4.SelectedIndex = 26
+        frm.ToolStripButton1.PerformClick()
+        Return frm
+    End Function
+
+    Private Shared Function Book(file As String) As Microsoft.Office.Interop.Excel.Workbook
+        Return New Microsoft.Office.Interop.Excel.Application().Workbooks.Open(xlsPath & "2024\" & file)
+    End Function
+
+    Private Shared Function Cells(sheet As Microsoft.Office.Interop.Excel.Worksheet, ParamArray a() As String) As String()
+        Return a.Select(Function(x) CStr(sheet.Range(x).Value)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub SettingsDialogOpensWithoutSettingsAndItsFoldersAreUsedNextStart()
+        Dim odz As String = TempDir(), xls As String = TempDir(), shown As Integer = 0
+        IO.File.Delete(AppPath() & "Exodds2.ini.config")
+        Dim dlg = Global.Exodds2.My.MyProject.Forms.frmSet
+        AddHandler dlg.VisibleChanged, Sub()
+                                           If Not dlg.Visible Then Exit Sub
+                                           shown += 1
+                                           dlg.TextBox1.Text = odz
+                                           dlg.TextBox2.Text = xls
+                                           dlg.OK_Button.PerformClick()
+                                       End Sub
+        Confing_Open()
+        OdzPath = ""
+        xlsPath = ""
+        Confing_Open()
+        Assert.Equal(1, shown)
+        Assert.Equal({odz, xls}, {OdzPath, xlsPath})
+    End Sub
+
+    <Fact>
+    Public Sub RaceListHoldsTheRacesOfTheChosenDays()
+        Dim frm = Start()
+        Assert.Equal({"東京20240526", "01", "20240526", "東京20240526R01", "02回12日", "日本ダービー", "サラ系３歳 G1 ｵｰﾌﾟﾝ", "202405260501"},
+                     frm.ListView1.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(x) x.Text))
+        Assert.Equal({"東京20240526R01", "東京20240526R11"}, frm.ListView1.Items.Cast(Of ListViewItem).Select(Function(x) x.SubItems(3).Text))
+
+        frm.ToolStripComboBox2.SelectedIndex = 25
+        frm.ToolStripComboBox4.SelectedIndex = 25
+        frm.ToolStripButton1.PerformClick()
+        Assert.Equal("東京20240525R11", frm.ListView1.Items.Cast(Of ListViewItem).Single().SubItems(3).Text)
+        frm.ToolStripComboBox1.SelectedIndex = 6
+        frm.ToolStripComboBox3.SelectedIndex = 6
+        frm.ToolStripButton1.PerformClick()
+        Assert.Equal(0, frm.ListView1.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub LatestOddsSheetHoldsOddsResultsAndGridsAndIsSaved()
+        Dim frm = Start()
+        IO.File.Delete(OdzPath & "2024\東京20240526R01.wak")
+        frm.CheckBox1.Checked = True
+        frm.CheckBox2.Checked = False
+        For Each it As ListViewItem In frm.ListView1.Items
+            it.Checked = True
+        Next
+        Excel_JRA_Odds()
+
+        Assert.All(frm.ListView1.Items.Cast(Of ListViewItem), Sub(x) Assert.False(x.Checked))
+        Dim b = Book("東京20240526.xlsx")
+        Assert.Equal(12, b.Worksheets.Count)
+        Assert.Equal({"1R", Nothing}, {b.Sheets(1).Name, CStr(b.Sheets(1).Range("A1").Value)})
+        Dim s = b.Sheets(11)
+        Assert.Equal({"11R", "東京", "2024年 05月 26日 02回 12日", "15:40現在", "日本ダービー", "芝 2400"}, Cells(s, "A1", "B1", "C1", "A2", "M1", "H2"))
+        ' Runner 1 and 8: number, name, win odds, the win ratio to the next favourite.
+        Assert.Equal({"01", "ウマ1", "   1.2", "1.83", "08", "   8.2"}, Cells(s, "B4", "D4", "K4", "P4", "B11", "K11"))
+        ' Results and payouts, with no 返還 row for the blank refund slots.
+        Assert.Equal({"1", "単勝", "01", "       210", "馬連", " 01-02", "３連単", " 01-02-03", Nothing}, Cells(s, "S4", "Z4", "AA4", "AB4", "Z5", "AA5", "Z6", "AA6", "Z7"))
+        ' Grids: 枠連 from row 14, 馬連 25, ワイドL 36, ワイドH 47, 馬単 58, 3連複 blocks from 69; no 3連単.
+        Assert.Equal({"枠連", "  12.2", "馬連", "  12.2", "  12.2", Nothing, "ワイドL", "  12.2", "ワイドH", " 112.2", "馬単", "  12.2", "  21.2"},
+                     Cells(s, "A14", "B16", "A25", "B27", "C26", "B26", "A36", "B38", "A47", "B49", "A58", "B60", "C59"))
+        Assert.Equal({"No 01", "３連複", " 123.2", "No 08", " 678.2", Nothing}, Cells(s, "A68", "A69", "C72", "A145", "G153", "A157"))
+    End Sub
+
+    <Fact>
+    Public Sub TimeSeriesBookHasASheetPerBetTypeAndAColumnPerSnapshot()
+        Dim frm = Start()
+        IO.File.Delete(OdzPath & "2024\東京20240526R01.wak")
+        frm.CheckBox1.Checked = True
+        frm.CheckBox2.Checked = True
+        For Each it As ListViewItem In frm.ListView1.Items
+            it.Checked = True
+        Next
+        Excel_JRA_Odds_RTD()
+
+        Dim b = Book("東京20240526R11.xlsx")
+        Assert.Equal({"単複", "枠連", "馬連", "ワイド", "馬単", "３連複", "３連単"}, Enumerable.Range(1, 7).Select(Function(i) b.Sheets(i).Name))
+        Assert.Equal({"11R", " 15:00", " 15:40", "   1.1", "   1.2", "   8.2", Nothing}, Cells(b.Sheets(1), "A1", "C3", "D3", "C4", "D4", "D11", "E4"))
+        Assert.Equal({"01", "02", "  12.1", "  12.2", "07", "08", "  78.2"}, Cells(b.Sheets(3), "A4", "B4", "C4", "D4", "A31", "B31", "D31"))
+        Assert.Equal({"  12.1"}, Cells(b.Sheets(4), "C4"))
+        Assert.Equal({"02", "01", "  21.2"}, Cells(b.Sheets(5), "A11", "B11", "D11"))
+        Assert.Equal({"01", "02", "03", " 123.1", " 123.2", "08", "07", "06", "   876.2"}, Cells(b.Sheets(6), "A4", "B4", "C4", "D4", "E4").Concat(Cells(b.Sheets(7), "A339", "B339", "C339", "E339")))
+    End Sub
+
+End Class
