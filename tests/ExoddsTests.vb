@@ -1,6 +1,9 @@
 Imports Xunit
 Imports Exodds2
 
+' The programs' forms share one WinForms under Mono, which breaks when two test classes drive it at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class ExoddsTests
     Implements IDisposable
 

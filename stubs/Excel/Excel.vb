@@ -59,7 +59,7 @@ Public Class Workbooks
         Dim Book As New Workbook(App)
         Book.Name = "Book" & (Books.Count + 1)
         For i = 1 To 3
-            Book.Worksheets.Add().Name = "Sheet" & i
+            Book.Worksheets.Add()
         Next
         Books.Add(Book)
         Book.Activate()
@@ -251,7 +251,7 @@ Public Class Range
         End Set
     End Property
 
-    ''' <summary>The value of the range's first cell; Nothing empties it.</summary>
+    ''' <summary>The value of the range's first cell.</summary>
     Public Property Value As Object
         Get
             Dim v As Object = Nothing
@@ -259,11 +259,7 @@ Public Class Range
             Return v
         End Get
         Set(v As Object)
-            If v Is Nothing Then
-                Sheet.Values.Remove(Row1 * Worksheet.RowKey + Col1)
-            Else
-                Sheet.Values(Row1 * Worksheet.RowKey + Col1) = v
-            End If
+            Sheet.Values(Row1 * Worksheet.RowKey + Col1) = v
         End Set
     End Property
 
