@@ -7,15 +7,20 @@ Imports Exodds2
 Public Class ExoddsTests
     Implements IDisposable
 
+    Private Shared ReadOnly Made As New List(Of String)
+
     ' Forms left to the finalizer stop the runner under Mono.
     Public Sub Dispose() Implements IDisposable.Dispose
         Global.Exodds2.My.MyProject.Forms.frmMain.Dispose()
         Global.Exodds2.My.MyProject.Forms.frmSet.Dispose()
+        Made.ForEach(Sub(d) IO.Directory.Delete(d, True))
+        Made.Clear()
     End Sub
 
     Private Shared Function TempDir() As String
         Dim d As String = IO.Path.Combine(IO.Path.GetTempPath(), "exo" & Guid.NewGuid.ToString("N")) & "\"
         IO.Directory.CreateDirectory(d)
+        Made.Add(d)
         Return d
     End Function
 
