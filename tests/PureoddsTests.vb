@@ -15,6 +15,7 @@ Public Class PureoddsTests
         Dim odz As String = IO.Path.Combine(IO.Path.GetTempPath(), "pure" & Guid.NewGuid.ToString("N")) & "\"
         IO.Directory.CreateDirectory(odz & "2024")
         IO.File.WriteAllText(odz & "2024\東京20240526.pay2", String.Concat(Enumerable.Range(1, 12).Select(AddressOf PayLine)))
+        IO.File.WriteAllText(odz & "2024\東京20240602.pay2", PayLine(7))
         IO.File.Delete(AppPath() & "Pureodds2.ini.config")
         Call New iniXML(AppPath() & "Pureodds2.ini.config").WriteProfileString("dirOdz", odz)
         Confing_Open()
@@ -22,9 +23,9 @@ Public Class PureoddsTests
         Dim frm = Global.Pureodds2.My.MyProject.Forms.frmPay
         frm.Show()
         frm.NumericUpDown1.Value = 2024
-        Assert.Equal({"払戻一覧", "東京20240526.pay2"}, frm.ComboBox2.Items.Cast(Of String))
+        Assert.Equal(3, frm.ComboBox2.Items.Count)
         frm.ComboBox1.SelectedIndex = 5
-        Assert.Equal(2, frm.ComboBox2.Items.Count)
+        Assert.Equal({"払戻一覧", "東京20240526.pay2"}, frm.ComboBox2.Items.Cast(Of String))
         frm.ComboBox1.SelectedIndex = 4
         Assert.Equal(1, frm.ComboBox2.Items.Count)
 
@@ -33,6 +34,15 @@ Public Class PureoddsTests
         For race = 1 To 12
             Assert.Equal(race.ToString.PadLeft(2), frm.DataGridView1.Item(0, race * 3 - 3).Value)
             Assert.Equal((race * 100).ToString("#,0").PadLeft(10), frm.DataGridView1.Item(1, race * 3 - 3).Value)
+        Next
+        ' A file of one race after one of twelve: only its three rows are left filled.
+        frm.ComboBox1.SelectedIndex = 6
+        frm.ComboBox2.SelectedIndex = 1
+        Assert.Equal(" 7", frm.DataGridView1.Item(0, 0).Value)
+        For row = 3 To 35
+            For col = 0 To 21
+                Assert.Null(frm.DataGridView1.Item(col, row).Value)
+            Next
         Next
 
         frm.NumericUpDown1.Value = 2023

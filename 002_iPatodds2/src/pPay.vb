@@ -326,6 +326,12 @@ Public Class pPay
         i = 0
         strData = ""
         dgv = frmPay.DataGridView1
+        ' The previous file's rows are cleared first, so a file with fewer races leaves none behind.
+        For k = 0 To dgv.RowCount - 1
+            For u = 0 To dgv.ColumnCount - 1
+                dgv.Item(u, k).Value = Nothing
+            Next
+        Next
 
         If System.IO.File.Exists(Yomi) = True Then
 

@@ -11,9 +11,7 @@ Public Class frmPay
 
         Call DoEvents()
 
-        Me.Dispose()
         GC.Collect()
-        Call DoEvents()
     End Sub
 
     Private Sub frmPay_Resize(sender As Object, e As System.EventArgs) Handles Me.Resize
