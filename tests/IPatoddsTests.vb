@@ -59,7 +59,7 @@ Public Class IPatoddsTests
         Dim den As String = Header("1"), wak As String = Header("1") & "  " & "   1234567   2345678   3456789   7080900"
         For h = 1 To 8
             den &= "1" & h & h.ToString("00") & StrFont("ウマ" & h, 30) & StrFont("牡3", 6) & "480-  2" & StrFont("騎手" & h, 20) & "57.0" & StrFont("調教師", 30)
-            wak &= " " & h & h.ToString("00") & (h + 0.5).ToString("0.0").PadLeft(6) & "   1.1   1.5"
+            wak &= h & h.ToString("00") & (h + 0.5).ToString("0.0").PadLeft(6) & "   1.1   1.5"
         Next
         den &= Space(10 * 101)
         wak &= Space(10 * 21)
@@ -79,6 +79,9 @@ Public Class IPatoddsTests
             Assert.Contains(StrFont("ウマ8", 18) & StrFont("騎手8", 18), IO.File.ReadAllText(PatPath & "DE-581.JRA"))
             Assert.Contains("080480", IO.File.ReadAllText(PatPath & "UT-581.JRA"))
             Assert.Contains("東京2024020801", IO.File.ReadAllText(PatPath & "ZO-581.JRA"))
+            Assert.StartsWith("2024052620240526", IO.File.ReadAllText(PatPath & "ZO-581.JRA"))
+            ' PAT60 writes each bracket pair's odds in six characters.
+            If PatType = 3 Then Assert.Contains("0 1 2  12.0", IO.File.ReadAllText(PatPath & "ZO-581.JRA"))
             Assert.False(IO.File.Exists(PatPath & "DE-582.JRA"))
         Next
     End Sub

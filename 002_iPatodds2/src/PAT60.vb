@@ -249,7 +249,7 @@ Public Class PAT60
                 If Odds_f > 9999.9 Then
                     Odds = "9999.9"
                 Else
-                    Odds = StrMoji(Format(Wak.zOdds(k), "0.0"), 6)
+                    Odds = StrMoji(Format(Odds_f, "0.0"), 6)
                 End If
                 UmaData = UmaData & "0 " & Trim(Wak.zWak(k)) & Odds
             End If

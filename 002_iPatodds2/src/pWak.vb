@@ -44,8 +44,8 @@ Public Class pWak
         strData = ""
         OdzText = ""
         WakText = ""
-        ' Date8 returns characters 3-10 of the path argument, not the record's date.
-        OdzDate = Mid(Yomi, 3, 8)
+        ' Date8 returns the 8 characters after the 2-character venue in the file name.
+        OdzDate = Mid(Mid(Yomi, InStrRev(Yomi, "\") + 1), 3, 8)
 
         If System.IO.File.Exists(Yomi & ".wak") Then
             Dim Sr As System.IO.StreamReader
@@ -84,7 +84,7 @@ Public Class pWak
         strData = ""
         OdzText = ""
         WakText = ""
-        OdzDate = Mid(Yomi, 3, 8)
+        OdzDate = Mid(Mid(Yomi, InStrRev(Yomi, "\") + 1), 3, 8)
 
         If System.IO.File.Exists(Yomi & ".wak") Then
             Dim Sr As System.IO.StreamReader
