@@ -10,25 +10,26 @@ Public Class IpatTests
     <Fact>
     Public Sub SignInPostsAccount1sNumbersAndReachesTheNotice()
         Environment.SetEnvironmentVariable("JRA_SITE", Url)
-        App設定.appSettings = New SetConfing With {.PatNumber = 1}
-        inf.Initialize()
-        Dim dlg = Global.iPatodds2.My.MyProject.Forms.frmSET
-        dlg.Show()
-        dlg.TextBox5.Text = "AB12"
-        dlg.TextBox6.Text = "1234"
-        dlg.TextBox7.Text = "5678"
-        dlg.TextBox8.Text = "9012"
-        dlg.OK_Button.PerformClick()
+        App設定.appSettings = New SetConfing With {.PatNumber = 1, .dirOdz = IO.Path.GetTempPath(), .Pat1_inetID = ID_Change("AB12"),
+            .Pat1_kanyu = ID_Change("1234"), .Pat1_ansyou = ID_Change("5678"), .Pat1_ARS = ID_Change("9012")}
+        Confing_Close()
+        Confing_Open()
         IO.File.Delete(AppPath() & "iPatodds2.ini.config")
 
         Dim frm = Global.iPatodds2.My.MyProject.Forms.frmMain
         frm.Show()
         frm.IpatMenu.PerformClick()
         Assert.Equal("IPAT", frm.ToolStripStatusLabel3.Text)
-        frm.Close()
         ' The last post forwards the notice page's own fields.
         Assert.Equal({"pw_080_i.cgi?inetid=AB12&uh=&g=", "pw_020_i.cgi?uh=&inetid=AB12&g=&u=123456789012&i=1234&p=5678",
             "pw_020_i.cgi?uh=&inetid=AB12&g=&u=123456789012&nm=&zj="}, Site.IpatPosts)
+
+        ' With the site out of reach the error page has no title, and nothing is posted.
+        Environment.SetEnvironmentVariable("JRA_SITE", "http://127.0.0.1:1/")
+        frm.IpatMenu.PerformClick()
+        Assert.Equal("", frm.ToolStripStatusLabel3.Text)
+        Assert.Equal(3, Site.IpatPosts.Count)
+        frm.Close()
     End Sub
 
 End Class

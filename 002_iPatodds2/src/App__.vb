@@ -83,6 +83,15 @@ Module App設定
             inf.PatNo3(1) = ID_Number(appSettings.Pat3_kanyu)
             inf.PatNo3(2) = ID_Number(appSettings.Pat3_ansyou)
             inf.PatNo3(3) = ID_Number(appSettings.Pat3_ARS)
+            ' The saved account number picks the sign-in account as frmSET's OK does.
+            Select Case appSettings.PatNumber
+                Case 1
+                    inf.PatNum = inf.PatNo1.Clone
+                Case 2
+                    inf.PatNum = inf.PatNo2.Clone
+                Case Else
+                    inf.PatNum = inf.PatNo3.Clone
+            End Select
         End If
         Dim strUrl As String = "Software\Microsoft\Internet Explorer\Main\" +
                                 "FeatureControl\FEATURE_BROWSER_EMULATION"

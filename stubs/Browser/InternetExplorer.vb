@@ -24,10 +24,11 @@ Namespace SHDocVw
         ''' <summary>One document, as the WebBrowser's: a reference taken before a navigation sees the page that follows.</summary>
         Public ReadOnly Property Document As MSHTML.HTMLDocument
 
-        ''' <summary>The page's title.</summary>
+        ''' <summary>The page's title, empty for a page without one.</summary>
         Public ReadOnly Property LocationName As String
             Get
-                Return Document.getElementsByTagName("title").item(0).innerText
+                Dim title As MSHTML.IHTMLElement = Document.getElementsByTagName("title").item(0)
+                Return If(title Is Nothing, "", title.innerText)
             End Get
         End Property
 
