@@ -131,19 +131,26 @@ Public Class JraFetchTests
 
     <Fact>
     Public Sub AllModeMarksEveryChosenPoolOfOpenRaces()
+        ' frmMain starts with 全レース checked; the marks follow its race list.
+        Dim frm = Global.iPatodds2.My.MyProject.Forms.frmMain
+        frm.Show()
         KsSum = 1
         ReDim KS(1)
         KS(1).Initialize()
+        KS(1).Tosu(3) = "10頭"
         KS(1).Tosu(11) = "10頭"
         OdzBaba = {True, False}
-        OdzRace(0) = True
         OdzSiki(1) = True
         PsCheck = True
         Padock_Load_ALL()
+        Assert.Equal({"○", "○", Nothing, "○", "○"}, {Pdk(1).Odds(11, 2), Pdk(1).Odds(0, 0), Pdk(1).Odds(11, 1), Pdk(1).Odds(11, 0), Pdk(1).Odds(3, 2)})
+        frm.CheckedListBox1.SetItemChecked(0, False)
+        frm.CheckedListBox1.SetItemChecked(3, True)
+        Padock_Load_ALL()
         PsCheck = False
-        OdzRace(0) = False
         OdzSiki(1) = False
-        Assert.Equal({"○", "○", Nothing, "○"}, {Pdk(1).Odds(11, 2), Pdk(1).Odds(0, 0), Pdk(1).Odds(11, 1), Pdk(1).Odds(11, 0)})
+        frm.Close()
+        Assert.Equal({Nothing, "○"}, {Pdk(1).Odds(11, 2), Pdk(1).Odds(3, 2)})
     End Sub
 
     <Fact>

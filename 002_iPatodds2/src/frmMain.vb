@@ -27,6 +27,8 @@ Public Class frmMain
         End With
 
         If IO.File.Exists(AppPath() & "JraDen2.txt") Then KAISAI_FILE()
+        ' Item 0 is "all races", so list index j matches race j.
+        CheckedListBox1.SetItemChecked(0, True)
     End Sub
 
     Private Sub frmMain_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
@@ -39,6 +41,10 @@ Public Class frmMain
 
     Private Sub CheckedListBox2_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles CheckedListBox2.ItemCheck
         OdzBaba(e.Index) = (e.NewValue = CheckState.Checked)
+    End Sub
+
+    Private Sub CheckedListBox1_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles CheckedListBox1.ItemCheck
+        OdzRace(e.Index) = (e.NewValue = CheckState.Checked)
     End Sub
 
     Private Sub SetMenu_Click(sender As Object, e As EventArgs) Handles SetMenu.Click
