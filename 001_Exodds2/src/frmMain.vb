@@ -7,7 +7,9 @@ Public Class frmMain
     ''' </summary>
     Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
         Dim Wak As New pWak
-        Dim Race As New List(Of ListViewItem)
+        Dim Srt As New Sort
+        ' From 1 on, each race's sort key and then its columns, the last the key again, tab-separated.
+        Dim Race(0), Key As String
         Dim Kikan() As String = {ToolStripComboBox1.Text & ToolStripComboBox2.Text, ToolStripComboBox3.Text & ToolStripComboBox4.Text}
         Dim Folder As String = OdzPath & NumericUpDown1.Value & "\"
 
@@ -18,11 +20,16 @@ Public Class frmMain
             Dim Base As String = IO.Path.GetFileNameWithoutExtension(FilName)
             If Mid(Base, 7, 4) >= Kikan(0) And (Mid(Base, 7, 4) <= Kikan(1) Or Kikan(0) > Kikan(1)) Then
                 Wak.Pat_Odds(FilName)
-                Race.Add(New ListViewItem({Base.Substring(0, 10), Wak.Race, Mid(Base, 3, 8), Base, Wak.Kaiji & "回" & Wak.Nichi & "日",
-                    Wak.Label, Wak.Sara & " " & Wak.Joken, Mid(Base, 3, 8) & BabaNo_TohyoMax(Wak.Baba) & Wak.Race}))
+                Key = Mid(Base, 3, 8) & BabaNo_TohyoMax(Wak.Baba) & Wak.Race
+                ReDim Preserve Race(Race.Length)
+                Race(Race.Length - 1) = Key & vbTab & Mid(Base, 1, 10) & vbTab & Wak.Race & vbTab & Mid(Base, 3, 8) & vbTab & Base & vbTab &
+                    Wak.Kaiji & "回" & Wak.Nichi & "日" & vbTab & Wak.Label & vbTab & Wak.Sara & " " & Wak.Joken & vbTab & Key
             End If
         Next
-        ListView1.Items.AddRange(Race.OrderBy(Function(x) x.SubItems(7).Text).ToArray())
+        Srt.Sort_Min_Text(Race, Race.Length - 1)
+        For i As Integer = 1 To Race.Length - 1
+            ListView1.Items.Add(New ListViewItem(Split(Mid(Race(i), InStr(Race(i), vbTab) + 1), vbTab)))
+        Next
     End Sub
 
     Private Sub ToolStripButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click

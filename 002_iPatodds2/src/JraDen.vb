@@ -15,7 +15,7 @@ Module JraDen
     Public Sub GET_DEN_JRA(ByVal Index As Integer)
         Dim Url As String = "http://jra.jp/JRADB/accessD.html"
         Dim Pre As String = "return doAction('/JRADB/accessD.html','"
-        Dim Keys As New List(Of String), Lines As New List(Of String), Den As New List(Of String)
+        Dim Keys(-1), Den(-1), Lines As String
         Dim H As String
 
         ログイン.HtmPost("http://jra.jp/", "")
@@ -25,12 +25,13 @@ Module JraDen
                 H = .Item(i).InnerHtml
                 If InStr(.Item(i).InnerText, "回") <> 0 And InStr(.Item(i).InnerText, "日") <> 0 And InStr(H, Pre) <> 0 Then
                     H = Mid(H, InStr(H, Pre) + Len(Pre))
-                    Keys.Add(Left(H, InStr(H, "')") - 1))
+                    ReDim Preserve Keys(Keys.Length)
+                    Keys(Keys.Length - 1) = Left(H, InStr(H, "')") - 1)
                 End If
             Next
         End With
 
-        For m As Integer = 1 To Keys.Count
+        For m As Integer = 1 To Keys.Length
             ログイン.HtmPost(Url, "cname=" & Keys(m - 1))
             frmMain.ToolStripStatusLabel5.Text = "出馬表 " & m
             Dim Doc As HtmlDocument = frmIE.WebBrowser1.Document
@@ -43,32 +44,34 @@ Module JraDen
             Dim Baba As String = BabaName(Kai)
             Dim Dt As String = Trim(Doc.GetElementsByTagName("h2")(0).InnerText)
             Dim Day As Date = CDate(Left(Dt, InStr(Dt, "日")))
-            Dim Lbl As String = m.ToString("00") & ",{0}," & Baba & "," & Val(Kai).ToString("00") & "回," & Val(Mid(Kai, InStr(Kai, Baba) + 2)).ToString("00") & "日," &
-                Day.ToString("yyyy/MM/dd") & ",{1}," & Today.ToString("yyyyMMdd") & "," & Mid(Dt, InStr(Dt, "（") + 1, 1)
+            Dim Lbl As String = "," & Baba & "," & Val(Kai).ToString("00") & "回," & Val(Mid(Kai, InStr(Kai, Baba) + 2)).ToString("00") & "日," &
+                Day.ToString("yyyy/MM/dd") & ","
+            Dim Week As String = "," & Today.ToString("yyyyMMdd") & "," & Mid(Dt, InStr(Dt, "（") + 1, 1)
             Dim Th As HtmlElementCollection = Doc.GetElementsByTagName("th")
-            Dim Nm As List(Of HtmlElement) = Cells("race_name")
-            Dim Tm As List(Of String) = Texts("time"), Dist As List(Of String) = Texts("dist"), Course As List(Of String) = Texts("course")
-            Dim Num As List(Of String) = Texts("num"), Henko As List(Of String) = Texts("henko")
+            Dim Nm() As HtmlElement = Cells("race_name")
+            Dim Tm() As String = Texts("time"), Dist() As String = Texts("dist"), Course() As String = Texts("course")
+            Dim Num() As String = Texts("num"), Henko() As String = Texts("henko")
             For i As Integer = 0 To Th.Count - 1
                 H = Th(i).InnerHtml
                 Dim R As Integer = Val(Mid(H, InStr(H, "btn_race_num") + 12))
                 H = Mid(H, InStr(H, Pre) + Len(Pre))
                 H = Left(H, InStr(H, "')") - 1)
-                Dim L As String = String.Format(Lbl, R.ToString("00"), Tm(i))
+                Dim L As String = m.ToString("00") & "," & R.ToString("00") & Lbl & Tm(i) & Week
                 If KeyCheck(R) Then
                     Dim T() As String = Split(Nm(i).InnerText, vbCrLf)
-                    Lines.Add(L & "," & Trim(T(T.Length - 1)) & "," & Trim(T(0)) & "," & GradeIcon(Nm(i)) & "," & Course(i) & "," &
-                        Replace(Replace(Dist(i), "メートル", ""), ",", "") & "," & Val(Num(i)) & "," & Henko(i) & "," & H)
-                    Den.Add(H)
+                    Lines &= L & "," & Trim(T(T.Length - 1)) & "," & Trim(T(0)) & "," & GradeIcon(Nm(i)) & "," & Course(i) & "," &
+                        Replace(Replace(Dist(i), "メートル", ""), ",", "") & "," & Val(Num(i)) & "," & Henko(i) & "," & H & vbCrLf
+                    ReDim Preserve Den(Den.Length)
+                    Den(Den.Length - 1) = H
                 Else
-                    Lines.Add(L & ",,,,,,,,")
+                    Lines &= L & ",,,,,,,," & vbCrLf
                     Append(".den", StrFont(Baba, 4) & R.ToString("00") & Space(2) & Val(Kai).ToString("00") & Val(Mid(Kai, InStr(Kai, Baba) + 2)).ToString("00") &
                         Day.ToString("yyyyMMdd") & Replace(Tm(i), ":", ""), 1948, False)
                 End If
             Next
         Next
 
-        If Lines.Count > 0 Then IO.File.WriteAllText(AppPath() & "JraDen2.txt", String.Join(vbCrLf, Lines) & vbCrLf, System.Text.Encoding.Default)
+        If Lines <> "" Then IO.File.WriteAllText(AppPath() & "JraDen2.txt", Lines, System.Text.Encoding.Default)
 
         For Each K As String In Den
             ログイン.HtmPost(Url, "cname=" & K)
@@ -83,10 +86,10 @@ Module JraDen
     ''' </summary>
     Private Sub DEN_INFO()
         Dim Line As String = MidB(Head(Nothing), 1, 130)
-        Dim Wak As List(Of String) = Texts("waku"), No As List(Of String) = Texts("umaban"), Horse As List(Of String) = Texts("horse")
-        Dim Age As List(Of String) = Texts("age"), Weight As List(Of String) = Texts("weight"), Jockey As List(Of String) = Texts("jockey")
-        Dim Carried As List(Of String) = Texts("carried"), Trainer As List(Of String) = Texts("trainer")
-        For i As Integer = 0 To No.Count - 1
+        Dim Wak() As String = Texts("waku"), No() As String = Texts("umaban"), Horse() As String = Texts("horse")
+        Dim Age() As String = Texts("age"), Weight() As String = Texts("weight"), Jockey() As String = Texts("jockey")
+        Dim Carried() As String = Texts("carried"), Trainer() As String = Texts("trainer")
+        For i As Integer = 0 To No.Length - 1
             ' "480(+2)": 480 and "+  2"; a scratched runner's cell reads 取消.
             Dim W As String = Weight(i), P As Integer = InStr(Weight(i), "(")
             Dim C As String = If(P = 0, "", Mid(W, P + 1, Len(W) - P - 1))

@@ -18,7 +18,10 @@ Module 関数
     ''' The digits of a vote total: "1,234,567" gives "1234567".
     ''' </summary>
     Public Function GetNumber(ByVal Yomi As String) As String
-        Return New String(Yomi.Where(Function(c) Char.IsDigit(c)).ToArray())
+        GetNumber = ""
+        For i As Integer = 1 To Len(Yomi)
+            If Char.IsDigit(Yomi, i - 1) Then GetNumber &= Mid(Yomi, i, 1)
+        Next
     End Function
 
     ''' <summary>

@@ -764,15 +764,23 @@ Module オッズビュア
         '式別ごとの払戻枠数と馬番・配当
         Dim Siki() As String = {"単勝", "複勝", "枠連", "馬連", "馬単", "ワイド", "３連複", "３連単", "返還"}
         Dim Max() As Integer = {3, 5, 3, 3, 6, 9, 5, 9, 9}
-        Dim Kumi() As Func(Of Integer, String) = {AddressOf Sei.Tan, AddressOf Sei.Fuk, AddressOf Sei.Wak, AddressOf Sei.Uma, AddressOf Sei.Tan2,
-                                                  AddressOf Sei.Wide, AddressOf Sei.Fuk3, AddressOf Sei.Tan3, AddressOf Sei.Henkan}
-        Dim Pay() As Func(Of Integer, String) = {AddressOf Sei.TanPay, AddressOf Sei.FukPay, AddressOf Sei.WakPay, AddressOf Sei.UmaPay, AddressOf Sei.Tan2Pay,
-                                                 AddressOf Sei.WidePay, AddressOf Sei.Fuk3Pay, AddressOf Sei.Tan3Pay, Function(k) ""}
+        Dim Kumi, Pay As String
         With frmDen.DataGridView18
             .Rows.Clear()
             For i = 0 To Siki.GetUpperBound(0)
                 For j = 1 To Max(i)
-                    If Kumi(i)(j).Trim <> "" Then .Rows.Add(Siki(i), Kumi(i)(j).Trim, Pay(i)(j).Trim)
+                    Select Case i
+                        Case 0 : Kumi = Sei.Tan(j) : Pay = Sei.TanPay(j)
+                        Case 1 : Kumi = Sei.Fuk(j) : Pay = Sei.FukPay(j)
+                        Case 2 : Kumi = Sei.Wak(j) : Pay = Sei.WakPay(j)
+                        Case 3 : Kumi = Sei.Uma(j) : Pay = Sei.UmaPay(j)
+                        Case 4 : Kumi = Sei.Tan2(j) : Pay = Sei.Tan2Pay(j)
+                        Case 5 : Kumi = Sei.Wide(j) : Pay = Sei.WidePay(j)
+                        Case 6 : Kumi = Sei.Fuk3(j) : Pay = Sei.Fuk3Pay(j)
+                        Case 7 : Kumi = Sei.Tan3(j) : Pay = Sei.Tan3Pay(j)
+                        Case 8 : Kumi = Sei.Henkan(j) : Pay = ""
+                    End Select
+                    If Kumi.Trim <> "" Then .Rows.Add(Siki(i), Kumi.Trim, Pay.Trim)
                 Next
             Next
         End With

@@ -15,18 +15,21 @@ Module 頁解析
     End Function
 
     ''' <summary>The td cells of a class, in page order.</summary>
-    Function Cells(ByVal Cls As String) As List(Of HtmlElement)
+    Function Cells(ByVal Cls As String) As HtmlElement()
         Dim Td As HtmlElementCollection = frmIE.WebBrowser1.Document.GetElementsByTagName("td")
-        Dim C As New List(Of HtmlElement)
+        Dim C(-1) As HtmlElement
         For i As Integer = 0 To Td.Count - 1
-            If Td(i).GetAttribute("className") = Cls Then C.Add(Td(i))
+            If Td(i).GetAttribute("className") = Cls Then ReDim Preserve C(C.Length) : C(C.Length - 1) = Td(i)
         Next
         Return C
     End Function
 
     ''' <summary>The texts of the td cells of a class, in page order.</summary>
-    Function Texts(ByVal Cls As String) As List(Of String)
-        Return Cells(Cls).Select(Function(E) Trim(E.InnerText)).ToList
+    Function Texts(ByVal Cls As String) As String()
+        Dim C() As HtmlElement = Cells(Cls)
+        Dim T(C.Length - 1) As String
+        For i As Integer = 0 To C.Length - 1 : T(i) = Trim(C(i).InnerText) : Next
+        Return T
     End Function
 
     ''' <summary>The grade ("G1".."G3") of a race_name cell's icon, or "".</summary>
@@ -58,45 +61,47 @@ Module 頁解析
             StrFont(Texts("weather")(0), 8) & StrFont(Texts("going")(0), 12) & StrFont(Start, 5) & Space(2)
     End Function
 
-    ''' <summary>The page's odds by combination ("1-2"), from its combo and odds cells.</summary>
-    Function OddsTable() As Dictionary(Of String, String)
-        Dim K As List(Of String) = Texts("combo"), O As List(Of String) = Texts("odds")
-        Dim D As New Dictionary(Of String, String)
-        For i As Integer = 0 To K.Count - 1
-            D(K(i)) = O(i)
+    ''' <summary>The page's odds by combination ("1-2" at (1, 2, 0)), from its combo and odds cells.</summary>
+    Function OddsTable() As String(,,)
+        Dim K() As String = Texts("combo"), O() As String = Texts("odds")
+        Dim D(18, 18, 18) As String
+        For i As Integer = 0 To K.Length - 1
+            Dim N() As String = Split(K(i) & "-0", "-")
+            D(Val(N(0)), Val(N(1)), Val(N(2))) = O(i)
         Next
         Return D
     End Function
 
     ''' <summary>
-    ''' One slot of Size bytes: a space, the numbers in format Fmt joined by "-", then the
+    ''' One slot of Size bytes: a space, the numbers (C unless 0) in format Fmt joined by "-", then the
     ''' combination's odds (a "low-high" range as two) fitted to Width bytes each.
     ''' </summary>
-    Function Slot(ByVal D As Dictionary(Of String, String), ByVal Fmt As String, ByVal Width As Integer, ByVal Size As Integer, ByVal ParamArray No() As Integer) As String
-        Dim O As String = Nothing
-        Dim S As String = " " & String.Join("-", No.Select(Function(n) n.ToString(Fmt)))
-        If D.TryGetValue(String.Join("-", No), O) Then
-            For Each V As String In Split(O, "-")
-                S &= StrMoji(V, Width)
-            Next
-        End If
+    Function Slot(ByVal D(,,) As String, ByVal Fmt As String, ByVal Width As Integer, ByVal Size As Integer, ByVal A As Integer, ByVal B As Integer, ByVal C As Integer) As String
+        Dim S As String = " " & A.ToString(Fmt) & "-" & B.ToString(Fmt)
+        If C > 0 Then S &= "-" & C.ToString(Fmt)
+        For Each V As String In Split(D(A, B, C), "-") : S &= StrMoji(V, Width) : Next
         Return S & Space(Size - LenB(S))
     End Function
 
     ''' <summary>
     ''' Appends the line of the pool page loaded: heading, the pool's votes, then a slot of Size bytes
-    ''' (odds of Width bytes) for each K of the runners, in order: ascending, or every order when
-    ''' Ordered, so (1,2), (1,3) .. or (1,2), (1,3) .. (2,1), (2,3) ..
+    ''' (odds of Width bytes) for each K (2 or 3) of the runners, in order: ascending, or every order
+    ''' when Ordered, so (1,2), (1,3) .. or (1,2), (1,3) .. (2,1), (2,3) ..
     ''' </summary>
     Sub PoolOdds(ByVal Ext As String, ByVal K As Integer, ByVal Ordered As Boolean, ByVal Width As Integer, ByVal Size As Integer, ByVal LineSize As Integer)
         Dim Line As String = Head(Nothing) & StrMoji(Texts("vote")(0), 10) & Space(10)
-        Dim D As Dictionary(Of String, String) = OddsTable()
+        Dim D(,,) As String = OddsTable()
         Dim T As Integer = Val(MidB(Line, 7, 2))
-        Dim C As IEnumerable(Of Integer()) = {New Integer() {}}
-        For n As Integer = 1 To K
-            C = C.SelectMany(Function(p) Enumerable.Range(1, T).Where(Function(x) Not p.Contains(x) AndAlso (Ordered OrElse p.Length = 0 OrElse x > p.Last)).Select(Function(x) p.Concat({x}).ToArray))
+        Dim a, b, c As Integer
+        For a = 1 To T
+            For b = 1 To T
+                If K = 2 And b <> a And (Ordered Or b > a) Then Line &= Slot(D, "00", Width, Size, a, b, 0)
+                For c = 1 To T
+                    If K = 3 And b <> a And c <> a And c <> b And (Ordered Or (b > a And c > b)) Then Line &= Slot(D, "00", Width, Size, a, b, c)
+                Next
+            Next
         Next
-        Append(Ext, Line & String.Concat(C.Select(Function(p) Slot(D, "00", Width, Size, p))), LineSize, True)
+        Append(Ext, Line, LineSize, True)
     End Sub
 
     ''' <summary>
@@ -122,17 +127,17 @@ Public Class getTan
     ''' </summary>
     Public Sub Get_Odds(ByVal postWak As String, ByVal hondai66 As String)
         Dim Line As String = Head(hondai66)
-        Dim Hyo As List(Of String) = Texts("vote")
-        Dim Wak As List(Of String) = Texts("waku"), No As List(Of String) = Texts("umaban")
-        Dim Tan As List(Of String) = Texts("odds_tan"), Fuk As List(Of String) = Texts("odds_fuku")
+        Dim Hyo() As String = Texts("vote")
+        Dim Wak() As String = Texts("waku"), No() As String = Texts("umaban")
+        Dim Tan() As String = Texts("odds_tan"), Fuk() As String = Texts("odds_fuku")
         Dim Body As String = ""
-        For i As Integer = 0 To No.Count - 1
+        For i As Integer = 0 To No.Length - 1
             Dim F() As String = Split(Fuk(i) & "-", "-")
             Body &= StrFont(Wak(i), 1) & Val(No(i)).ToString("00") & StrMoji(If(Tan(i) = "取消", "ﾄﾘｹｼ", Tan(i)), 6) & StrMoji(F(0), 6) & StrMoji(F(1), 6)
         Next
         Body &= Space(378 - LenB(Body))
         Dim WakHyo As String = ""
-        Dim D As New Dictionary(Of String, String)
+        Dim D(18, 18, 18) As String
         If postWak <> "cname=" Then
             HtmPost("http://jra.jp/JRADB/accessO.html", postWak)
             D = OddsTable()
@@ -140,7 +145,7 @@ Public Class getTan
         End If
         For w1 As Integer = 1 To 8
             For w2 As Integer = w1 To 8
-                Body &= Slot(D, "0", 6, 10, w1, w2)
+                Body &= Slot(D, "0", 6, 10, w1, w2, 0)
             Next
         Next
         Append(".wak", Line & StrMoji(Hyo(0), 10) & StrMoji(Hyo(1), 10) & StrMoji(WakHyo, 10) & Space(10) & Body, 912, True)
@@ -186,19 +191,23 @@ Public Class getSei
     ''' </summary>
     Public Sub GET_SEI()
         Dim Line As String = MidB(Head(Nothing), 1, 130) & "1"
-        Dim Place As List(Of String) = Texts("place"), Wak As List(Of String) = Texts("waku"), No As List(Of String) = Texts("umaban")
-        Dim Horse As List(Of String) = Texts("horse"), Time As List(Of String) = Texts("result_time")
-        For i As Integer = 0 To No.Count - 1
+        Dim Place() As String = Texts("place"), Wak() As String = Texts("waku"), No() As String = Texts("umaban")
+        Dim Horse() As String = Texts("horse"), Time() As String = Texts("result_time")
+        For i As Integer = 0 To No.Length - 1
             Line &= Space(2) & StrMoji(If(Val(Place(i)) = 0, "", Place(i)), 2) & StrMoji(Wak(i), 2) & StrMoji(No(i), 2) & StrFont(Horse(i), 30) & StrFont(Time(i), 12)
         Next
         Line &= Space(1031 - LenB(Line))
-        Dim Pool As List(Of String) = Texts("pool"), Combo As List(Of String) = Texts("combo"), Pay As List(Of String) = Texts("pay")
+        Dim Pool() As String = Texts("pool"), Combo() As String = Texts("combo"), Pay() As String = Texts("pay")
         For Each P As String In {"単勝,3,13", "複勝,5,13", "枠連,3,15", "馬連,3,15", "馬単,6,15", "ワイド,9,15", "３連複,5,17", "３連単,9,17", "返還,9,15"}
-            Dim F() As String = P.Split(","c)
+            Dim F() As String = Split(P, ",")
             Dim S As String = ""
-            For i As Integer = 0 To Pool.Count - 1
-                If Pool(i) = F(0) Then
-                    S &= If(F(0) = "返還", StrFont(Combo(i), 15), " " & String.Join("", Combo(i).Split("-"c).Select(Function(n) StrMoji(n, 2))) & StrMoji(Replace(Pay(i), "円", ""), 10))
+            For i As Integer = 0 To Pool.Length - 1
+                If Pool(i) = F(0) And F(0) = "返還" Then
+                    S &= StrFont(Combo(i), 15)
+                ElseIf Pool(i) = F(0) Then
+                    S &= " "
+                    For Each N As String In Split(Combo(i), "-") : S &= StrMoji(N, 2) : Next
+                    S &= StrMoji(Replace(Pay(i), "円", ""), 10)
                 End If
             Next
             Line &= S & Space(CInt(F(1)) * CInt(F(2)) - LenB(S))
