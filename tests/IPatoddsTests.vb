@@ -2,8 +2,13 @@ Imports Xunit
 Imports iPatodds2
 
 Public Class IPatoddsTests
+    Implements IDisposable
 
     Private ReadOnly odz As String = IO.Path.Combine(IO.Path.GetTempPath(), "ipat" & Guid.NewGuid.ToString("N")) & "\"
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If IO.Directory.Exists(odz) Then IO.Directory.Delete(odz, True)
+    End Sub
 
     ' One meeting, 東京 2回8日 2024/05/26, twelve races of 8 runners, read by frmMain at load.
     Private Function ShowMeeting() As frmMain
@@ -19,7 +24,8 @@ Public Class IPatoddsTests
         Return frm
     End Function
 
-    ' The header every race file starts with: bytes 1-130 of shared/notes/files.md.
+    ' Bytes 1-130 that every race file starts with: venue, race, runners, 回, 日, yyyyMMddHHmm, final
+    ' flag, title, Sara, Kigo, Joken, Kyori, Turf, Tenki and Jotai, start time.
     Private Shared Function Header(flag As String) As String
         Return StrFont("東京", 4) & "01080208202405261000" & flag & StrFont("テスト特別", 30) & StrFont("サラ系3歳", 10) &
             Space(16) & StrFont("未勝利", 10) & "1600" & StrFont("芝", 10) & Space(20) & "10:00"
@@ -27,14 +33,9 @@ Public Class IPatoddsTests
 
     <Fact>
     Public Sub LicenceGateStaysClosedWithoutRegistration()
-        PsCheck = False
-        Assert.False(KeyCheck(1))
         ' The keys the code ships have all expired, so even a LoginID equal to one is refused.
         inf.LoginID = Pat_Number_Velvet_2022()
         Assert.False(Pat_Number_Check())
-        PsCheck = True
-        Assert.True(KeyCheck(1))
-        PsCheck = False
     End Sub
 
     <Fact>

@@ -211,17 +211,27 @@ Public Class JraFetchTests
     End Sub
 
     <Fact>
-    Public Sub ResultParserWritesSei2()
-        HtmPost("http://jra.jp/JRADB/accessS.html", "cname=pw01sde/0103")
-        Call New getSei().GET_SEI()
-        Dim s As New pSei
-        s.Pat_Sei(App設定.OdzPath & "2019\中山20190105R03")
-        Dim r As Site.Race = Site.Meetings(0).Races(2)
-        Assert.Equal({"1", "3", "カワセミ", "1:55.8", "1"}, {Trim(s.Chakujun(1)), Trim(s.UmaNo(1)), Trim(s.Bamei(1)), Trim(s.Chakusa(1)), s.Kakutei})
-        Assert.Equal({"3", (Site.Odds(r, 1, "3") * 100).ToString("#,0")}, {Trim(s.Tan(1)), Trim(s.TanPay(1))})
-        Dim w As String = Site.Winners(r, 8)(0)
-        Assert.Equal({w, (Site.Odds(r, 8, w) * 100).ToString("#,0")}, {Replace(s.Tan3(1), " ", ""), Trim(s.Tan3Pay(1))})
-        Assert.Equal("2", Trim(s.Henkan(1)))
+    Public Sub ResultsFetchWritesSei2AndJraSei2()
+        PsCheck = True
+        GET_SEI_JRA(1)
+        PsCheck = False
+        Dim lines() As String = IO.File.ReadAllLines(AppPath() & "JraSei2.txt")
+        IO.File.Delete(AppPath() & "JraSei2.txt")
+        Assert.Equal(12, lines.Length)
+        Assert.Equal("01,11,中山,01回,01日,土曜,4歳以上オープン,新春記念,G3,芝・右,2000,10頭,pw01sde/0111,pw15ou/01111", lines(10))
+        ' Each race's .sei2: the winner and its payout; race 3 also its refund and 3連単.
+        For Each r In Site.Meetings(0).Races
+            Dim s As New pSei
+            s.Pat_Sei(App設定.OdzPath & "2019\中山20190105R" & r.No.ToString("00"))
+            Dim w As String = r.Finisher(1).No
+            Assert.Equal({"1", w, r.Finisher(1).Name, r.Finisher(1).Time, "1", w, (Site.Odds(r, 1, w) * 100).ToString("#,0")},
+                         {Trim(s.Chakujun(1)), Trim(s.UmaNo(1)), Trim(s.Bamei(1)), Trim(s.Chakusa(1)), s.Kakutei, Trim(s.Tan(1)), Trim(s.TanPay(1))})
+        Next
+        Dim r3 As Site.Race = Site.Meetings(0).Races(2)
+        Dim s3 As New pSei
+        s3.Pat_Sei(App設定.OdzPath & "2019\中山20190105R03")
+        Dim t3 As String = Site.Winners(r3, 8)(0)
+        Assert.Equal({t3, (Site.Odds(r3, 8, t3) * 100).ToString("#,0"), "2"}, {Replace(s3.Tan3(1), " ", ""), Trim(s3.Tan3Pay(1)), Trim(s3.Henkan(1))})
     End Sub
 
 End Class

@@ -2,6 +2,13 @@ Imports Xunit
 Imports Pureodds2
 
 Public Class PureoddsTests
+    Implements IDisposable
+
+    Private ReadOnly odz As String = IO.Path.Combine(IO.Path.GetTempPath(), "pure" & Guid.NewGuid.ToString("N")) & "\"
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.Directory.Delete(odz, True)
+    End Sub
 
     ' One .pay2 line: venue, 回, 日, date, race, then the win slot (horse r, payout r*100) and
     ' blank slots for the rest, 813 bytes in all.
@@ -12,7 +19,6 @@ Public Class PureoddsTests
 
     <Fact>
     Public Sub PayoutFileIsListedByMonthAndShown()
-        Dim odz As String = IO.Path.Combine(IO.Path.GetTempPath(), "pure" & Guid.NewGuid.ToString("N")) & "\"
         IO.Directory.CreateDirectory(odz & "2024")
         IO.File.WriteAllText(odz & "2024\東京20240526.pay2", String.Concat(Enumerable.Range(1, 12).Select(AddressOf PayLine)))
         IO.File.WriteAllText(odz & "2024\東京20240602.pay2", PayLine(7))

@@ -117,8 +117,10 @@ Public Class ViewerTests
         Return Array.IndexOf(Place, h) + 1
     End Function
 
+    ' A click on race 2 fills the horse table, the entries, the result, the payouts and the pair and
+    ' trio tables.
     <Fact>
-    Public Sub ChosenRaceFillsTheHorseTable()
+    Public Sub ChosenRaceFillsEveryGrid()
         Click(Den.DataGridView1, 1)
         With Den.DataGridView2
             Assert.Equal(8, .RowCount)
@@ -132,38 +134,20 @@ Public Class ViewerTests
                 Assert.Equal(Bamei(2, h), .Item(6, h - 1).Value)
             Next
         End With
-    End Sub
 
-    <Fact>
-    Public Sub ChosenRaceFillsTheEntries()
-        Click(Den.DataGridView1, 0)
-        With Den.DataGridView3
-            Assert.Equal(8, .RowCount)
-            Assert.Equal("01|テスト１ホース１|鈴木||57.0|471|2|12.0|4.0|6.0|牡3|5|クビ|01", Row(Den.DataGridView3, 0))
-            Assert.Equal("02|テスト１ホース２|山本|▲|57.0|472|2|2.5|" & N(2.5 / 3, 0) & "|" & N(1.25, 0) & "|牡3|2|クビ|02", Row(Den.DataGridView3, 1))
-        End With
-    End Sub
+        Assert.Equal(8, Den.DataGridView3.RowCount)
+        Assert.Equal("01|テスト２ホース１|鈴木||57.0|471|2|12.0|4.0|6.0|牡3|5|クビ|01", Row(Den.DataGridView3, 0))
+        Assert.Equal("02|テスト２ホース２|山本|▲|57.0|472|2|2.5|" & N(2.5 / 3, 0) & "|" & N(1.25, 0) & "|牡3|2|クビ|02", Row(Den.DataGridView3, 1))
 
-    <Fact>
-    Public Sub ChosenRaceFillsTheResult()
-        Click(Den.DataGridView1, 0)
-        Assert.Equal(Enumerable.Range(1, 8).Select(Function(i) i & "|" & F2(Place(i - 1)) & "|" & Bamei(1, Place(i - 1)) & "|" & If(i = 1, "1:35.0", "クビ") & "|"),
+        Assert.Equal(Enumerable.Range(1, 8).Select(Function(i) i & "|" & F2(Place(i - 1)) & "|" & Bamei(2, Place(i - 1)) & "|" & If(i = 1, "1:35.0", "クビ") & "|"),
                      Enumerable.Range(0, Den.DataGridView17.RowCount).Select(Function(i) Row(Den.DataGridView17, i)))
-    End Sub
 
-    <Fact>
-    Public Sub ChosenRaceFillsThePayouts()
-        Click(Den.DataGridView1, 0)
         Assert.Equal({"単勝|06|400", "複勝|06|150", "複勝|02|110", "複勝|04|180", "馬連|02-06|500", "馬単|06-02|900", "ワイド|02-06|200", "ワイド|04-06|350",
                       "ワイド|02-04|260", "３連複|02-04-06|700", "３連単|06-02-04|2400"},
                      Enumerable.Range(0, Den.DataGridView18.RowCount).Select(Function(i) Row(Den.DataGridView18, i)))
-    End Sub
 
-    <Fact>
-    Public Sub ChosenRaceFillsThePairAndTrioTables()
-        Click(Den.DataGridView1, 0)
-        Dim H = Enumerable.Range(1, 8)
-        Dim Pairs = (From a In H, b In H Where a < b Select a, b).ToArray
+        Dim Nos = Enumerable.Range(1, 8)
+        Dim Pairs = (From a In Nos, b In Nos Where a < b Select a, b).ToArray
         Assert.Equal(28, Den.DataGridView6.RowCount)
         For i = 0 To 27
             Dim a = Pairs(i).a, b = Pairs(i).b
@@ -171,7 +155,7 @@ Public Class ViewerTests
                           N(T(a) * T(b) * 0.9 + T(a), 6), N(T(a) * T(b) * 0.9 + T(b), 6), N(T(a) * T(b) / 3, 6)},
                          {1, 2, 3, 4, 5, 6, 7}.Select(Function(c) Den.DataGridView6.Item(c, i).Value))
         Next
-        Dim Trios = (From a In H, b In H, c In H Where a < b And b < c Select {a, b, c}).ToArray
+        Dim Trios = (From a In Nos, b In Nos, c In Nos Where a < b And b < c Select {a, b, c}).ToArray
         Dim Tan3 = Function(u() As Integer, x As Integer, y As Integer, z As Integer) N(T(u(x)) * T(u(y)) * T(u(z)) / 10 + T(u(x)) + T(u(y)) / 2, 8)
         Assert.Equal(56, Den.DataGridView7.RowCount)
         For i = 0 To 55
