@@ -20,8 +20,11 @@ Module App設定
         If System.IO.File.Exists(DatPath) Then
             Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(SetConfing))
             Dim fs As New System.IO.FileStream(DatPath, System.IO.FileMode.Open)
-            appSettings = CType(serializer.Deserialize(fs), SetConfing)
-            fs.Close()
+            Try
+                appSettings = CType(serializer.Deserialize(fs), SetConfing)
+            Finally
+                fs.Close()
+            End Try
         End If
 
         OdzPath = chkPath(appSettings.dirJra)
@@ -34,9 +37,10 @@ Module App設定
                 ' settings file.
                 xmlDoc.XmlResolver = Nothing
                 xmlDoc.Load(受渡.AppPath() & "iPatodds2.ini.config")
-                ' Takes the first dirOdz element. If the file has none, Item(0) is Nothing and
-                ' reading InnerText throws.
-                OdzPath = xmlDoc.GetElementsByTagName("dirOdz").Item(0).InnerText
+                ' Takes the first dirOdz element. If the file has none, the settings dialog asks
+                ' for the folders instead.
+                Dim OdzNode As System.Xml.XmlNode = xmlDoc.GetElementsByTagName("dirOdz").Item(0)
+                If OdzNode Is Nothing Then frmSet.ShowDialog() Else OdzPath = OdzNode.InnerText
             Else
                 frmSet.ShowDialog()
             End If

@@ -139,7 +139,7 @@ Public Class Sort
             ' roughly 500,000 calls.
             For j = i + 1 To Sum
                 受渡.DoEvents()
-                If Srt(j, SortNo) < Min Then
+                If Val(Srt(j, SortNo)) < Val(Min) Then
 
                     Min = Srt(j, SortNo)
                     k = j

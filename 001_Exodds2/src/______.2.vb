@@ -342,11 +342,11 @@ Module シート時系列
                     For N = 1 To 36
                         DoEvents()
 
-                        ' Blank pairs are skipped, and the next non-blank odds go to the next free
-                        ' row rather than to row N + 3.
+                        ' Blank pairs are skipped, and each pair's odds go to row N + 3, beside its
+                        ' labels.
                         If Trim(Wak.zWak1(N)) <> "" Then
                             A_wakjun = A_wakjun + 1
-                            xlsWakSheet.Cells(A_wakjun + 3, j + 2) = Wak.zOdds(N)
+                            xlsWakSheet.Cells(N + 3, j + 2) = Wak.zOdds(N)
                             frmMain.ToolStripStatusLabel3.Text = "単複枠 " & StrMoji(N.ToString, 2) & " / " & "36"
                         End If
                     Next N

@@ -212,8 +212,8 @@ Module シートオッズ
             Wak.Odds_Ninki()
             Wak.Odds_Ninki_Sort()
 
-            ' The jockey and trainer columns, F and N, use a smaller font.
-            .Range(.Cells(4, 6), .Cells(3 + Tosu, 6)).Font.Size = 10
+            ' The jockey and trainer columns, E and N, use a smaller font.
+            .Range(.Cells(4, 5), .Cells(3 + Tosu, 5)).Font.Size = 10
             .Range(.Cells(4, 14), .Cells(3 + Tosu, 14)).Font.Size = 10
 
             .Range("C3:D3").MergeCells = True
@@ -232,8 +232,8 @@ Module シートオッズ
 
                 .Range("A" & i + 3).Value = Wakjun
                 .Range("B" & i + 3).Value = Wak.Uma(i)
-                .Range("D" & i + 3).Value = Den.Bamei(i)
-                .Range("F" & i + 3).Value = Den.Kisi(i) & " " & Den.Minarai(i)
+                .Range("C" & i + 3).Value = Den.Bamei(i)
+                .Range("E" & i + 3).Value = Den.Kisi(i) & " " & Den.Minarai(i)
                 .Range("G" & i + 3).Value = Den.Juryo(i)
                 .Range("H" & i + 3).Value = Den.Batai(i)
                 .Range("I" & i + 3).Value = Den.ZogenPlsMns(i)

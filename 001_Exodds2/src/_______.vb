@@ -193,22 +193,18 @@ Module シートエクセル
         ' The wait is limited to one minute from the call.
         Check_Time = Date.Now + TimeSpan.Parse("00:01")
 
-        ' When no Excel process exists on entry, this returns False at once without waiting.
-        If System.Diagnostics.Process.GetProcessesByName("Excel").Length <> 0 Then
+        Do While Now() < Check_Time
+            Wait_Sleep(3000)
 
-            Do While Now() < Check_Time
-                Wait_Sleep(3000)
+            If System.Diagnostics.Process.GetProcessesByName("Excel").Length <> 0 Then
+                Excel_Start_Check = True
+                GoTo Michi
+            End If
 
-                If System.Diagnostics.Process.GetProcessesByName("Excel").Length <> 0 Then
-                    Excel_Start_Check = True
-                    GoTo Michi
-                End If
+            Wait_Sleep(1000)
 
-                Wait_Sleep(1000)
-
-            Loop
+        Loop
 Michi:
-        End If
 
     End Function
 

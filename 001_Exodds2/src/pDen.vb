@@ -22,11 +22,13 @@ Public Class pDen
 
     ''' <summary>
     ''' Only the first CRLF-separated line of the file is parsed; later lines are read and dropped.
-    ''' When the file does not exist nothing is parsed and the Den fields keep whatever an earlier
-    ''' call left.
+    ''' When the file does not exist nothing is parsed, FileExists is False and the Den fields are
+    ''' empty.
     ''' </summary>
     Public Sub Pat_Den(ByVal Yomi As String)
         strData = ""
+        DenFile = False
+        DenBaba = "" : DenDate = "" : DenText = "" : DenBamei = ""
         If System.IO.File.Exists(Yomi) Then
             Dim sr As New System.IO.StreamReader(Yomi, System.Text.Encoding.Default)
             strData = sr.ReadToEnd()

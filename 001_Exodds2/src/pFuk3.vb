@@ -67,6 +67,7 @@ Public Class pFuk3
     ''' </summary>
     Public Sub Pat_Odds(ByVal Yomi As String) ' 読み込みファイル名
         t = 0
+        UmaSum = 0
         OdzFile = False
         strData = ""
         DenBaba = ""
@@ -121,6 +122,7 @@ Public Class pFuk3
             Exit Sub
         End If
         t = 0
+        UmaSum = 0
         OdzFile = False
         strData = ""
         DenBaba = ""
@@ -137,6 +139,7 @@ Public Class pFuk3
                 ' record kept.
                 If Not Time.Trim = "" Then
                     strData = Time
+                    DenDate = MidB(strData, 13, 12)
                     If (Year() & Month() & Day() & GetOdds()) > Manual Then
                         Exit Do
                     End If
@@ -339,7 +342,7 @@ Public Class pFuk3
     Public Function Hasou() As String
         retText = ""
         If InStr(Start, ":") <> 0 Then
-            retText = Left(Start, InStr(Start, ":") - 1) & Right(Start, Len(Start) - InStr(Start, ":"))
+            retText = Trim(Left(Start, InStr(Start, ":") - 1) & Right(Start, Len(Start) - InStr(Start, ":")))
             Select Case Len(retText)
                 Case 3
                     retText = "0" & retText
@@ -375,12 +378,13 @@ Public Class pFuk3
     End Function
 
     Public Function Grade() As String 'HTMLタグ用
+        retText = ""
         Select Case Joken()
-            Case "G1 ｵｰﾌﾟﾝ"
+            Case "G1"
                 retText = "G1"
-            Case "G2 ｵｰﾌﾟﾝ"
+            Case "G2"
                 retText = "G2"
-            Case "G3 ｵｰﾌﾟﾝ"
+            Case "G3"
                 retText = "G3"
         End Select
         Return retText
@@ -433,7 +437,7 @@ Public Class pFuk3
                         If fVal = 0 Then
                             OddsVal = 99999.9
                         Else
-                            OddsVal = Val(Odds(i, j, k))
+                            OddsVal = fVal
                         End If
                         DblOdds = DblOdds + OddsVal
                     End If
@@ -468,18 +472,16 @@ Public Class pFuk3
             ReDim SrtOdz(kz, 4)
             ReDim Odz(kz)
             For i = 1 To kz
-                ' Slots whose odds are zero or non-numeric are left unset before the sort.
-                If Val(zOdds(i)) <> 0 Then
-                    Dim dblVal As Double = Val(zOdds(i))
-                    If dblVal = 0 Then
-                        SrtOdz(i, 1) = "99999.9"
-                    Else
-                        SrtOdz(i, 1) = (Val(zOdds(i))).ToString
-                    End If
-                    SrtOdz(i, 2) = zUma1(i)
-                    SrtOdz(i, 3) = zUma2(i)
-                    SrtOdz(i, 4) = zUma3(i)
+                ' Slots whose odds are zero or non-numeric get 99999.9, so they sort last.
+                Dim dblVal As Double = Val(zOdds(i))
+                If dblVal = 0 Then
+                    SrtOdz(i, 1) = "99999.9"
+                Else
+                    SrtOdz(i, 1) = (Val(zOdds(i))).ToString
                 End If
+                SrtOdz(i, 2) = zUma1(i)
+                SrtOdz(i, 3) = zUma2(i)
+                SrtOdz(i, 4) = zUma3(i)
             Next i
             Srt.Sort_Min(SrtOdz, kz, 1, 4)
             For i = 1 To kz

@@ -44,9 +44,10 @@ Public Class pPay
             strData = Reader.ReadToEnd
             Dim Splitor() As String = Split(strData, vbCrLf)
             kz = Splitor.GetUpperBound(0)
-            ' Only the last split element is used, so a file ending in CRLF leaves strData empty
-            ' and every field blank.
+            ' Only the last record is used. A file ending in CRLF leaves an empty last element, so
+            ' the line before it is taken.
             strData = Splitor(kz)
+            If kz > 0 And strData.Trim = "" Then strData = Splitor(kz - 1)
             Reader.Close()
             PayFile = True
             DenBaba = MidB(strData, 1, 8)
@@ -76,11 +77,11 @@ Public Class pPay
     End Function
 
     Public Function Kaiji() As String 'ビデオページ(回)
-        Return MidB(DenBaba, 9, 2)
+        Return MidB(DenBaba, 5, 2)
     End Function
 
     Public Function Nichi() As String 'ビデオページ(日目)
-        Return MidB(DenBaba, 11, 2)
+        Return MidB(DenBaba, 7, 2)
     End Function
 
     Public Function Year() As String 'オッズ発表年
@@ -192,7 +193,7 @@ Public Class pPay
         Return retText
     End Function
     Public Function Tan3Pay(ByVal Index As Integer) As String '３連単払戻金
-        Return MidB(strSanTan, ((Index * 50) - 47), 2)
+        Return MidB(strSanTan, ((Index * 17) - 9), 10)
     End Function
     ''' <summary>
     ''' Same slot as Tan2, joined with "&gt;" instead of "-".

@@ -54,9 +54,12 @@ Public Class pSei
 
         ' 出力文字列
         strData = ""
+        SeiFile = False
+        DenBaba = "" : DenDate = "" : DenText = "" : strSei = ""
+        strTan = "" : strFuk = "" : strWak = "" : strUma = "" : strUmaTan = ""
+        strWide = "" : strSanFuk = "" : strSanTan = "" : strHenkan = ""
 
-        ' When the file is missing, only strData is cleared. SeiFile and every slice keep whatever
-        ' an earlier call set.
+        ' When the file is missing, FileExists is False and every slice stays empty.
         If File.Exists(Yomi) Then
             Dim sr As StreamReader = New System.IO.StreamReader(Yomi, System.Text.Encoding.Default)                ' 成績表示
             strData = sr.ReadToEnd                                  ' 全部読んでみて

@@ -162,7 +162,7 @@ Public Class pTan
     Public Function Joken() As String
         Dim Str As String
         Dim Mj As String
-        Mj = Trim(受渡.MidB(strData, 58, 10))
+        Mj = Trim(受渡.MidB(strData, 82, 10))
         ' Trimmed text must match exactly. Any other condition text comes from positions 82-91.
         If Mj = "G1 ｵｰﾌﾟﾝ" Then
             Joken = "G1"
@@ -217,7 +217,7 @@ Public Class pTan
         If InStr(Start(), ":") <> 0 Then
             ' Drops the colon and pads to 4 digits. Example: "9:30" gives "0930", "10:05" gives
             ' "1005". Any other length gives "0000", and text with no colon gives "".
-            retText = Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":"))
+            retText = Trim(Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":")))
             Select Case Len(retText)
                 Case 3
                     retText = "0" & retText
@@ -262,6 +262,7 @@ Public Class pTan
     End Function
 
     Public Function Grade() As String
+        retText = ""
         Dim Mj As String
         Mj = Joken()
         If Mj = "G1" Then
@@ -323,9 +324,9 @@ Public Class pTan
         retText = ""
         Dim u As Integer = Wods(u1, u2)
         If u1 > 0 And u1 <= 8 And u2 > 0 And u2 <= 8 Then
-            ' Each bracket pair takes 10 positions after position 550 of strOdds, placed by its
-            ' Wods number. Example: pair (1,1) reads position 552.
-            retText = 受渡.MidB(strOdds, (10 * u - 8) + 550, 1)
+            ' Each bracket pair takes 10 positions after position 378 of strOdds (550 of the
+            ' line), placed by its Wods number. Example: pair (1,1) reads position 380.
+            retText = 受渡.MidB(strOdds, (10 * u - 8) + 378, 1)
         End If
         Return retText
     End Function
@@ -333,7 +334,7 @@ Public Class pTan
     Public Function Wak1(u1 As Integer, u2 As Integer) As String
         Dim u As Integer = Wods(u1, u2)
         If u1 > 0 And u1 <= 8 And u2 > 0 And u2 <= 8 Then
-            retText = 受渡.MidB(strOdds, (10 * u - 6) + 550, 1)
+            retText = 受渡.MidB(strOdds, (10 * u - 6) + 378, 1)
         End If
         Return retText
     End Function
@@ -341,21 +342,21 @@ Public Class pTan
     Public Function Wak2(u1 As Integer, u2 As Integer) As String
         Dim u As Integer = Wods(u1, u2)
         If u1 > 0 And u1 <= 8 And u2 > 0 And u2 <= 8 Then
-            retText = 受渡.MidB(strOdds, (10 * u - 5) + 550, 1)
+            retText = 受渡.MidB(strOdds, (10 * u - 5) + 378, 6)
         End If
         Return retText
     End Function
 
     Public Function zWak(Index As Integer) As String
-        Return 受渡.MidB(strOdds, (10 * Index - 8) + 550, 1)
+        Return 受渡.MidB(strOdds, (10 * Index - 8) + 378, 1)
     End Function
 
     Public Function zWak1(Index As Integer) As String
-        Return 受渡.MidB(strOdds, (10 * Index - 6) + 550, 1)
+        Return 受渡.MidB(strOdds, (10 * Index - 6) + 378, 1)
     End Function
 
     Public Function zWak2(Index As Integer) As String
-        Return 受渡.MidB(strOdds, (10 * Index - 5) + 550, 6)
+        Return 受渡.MidB(strOdds, (10 * Index - 5) + 378, 6)
     End Function
 
     Public Function RankTan(Index As Integer) As String

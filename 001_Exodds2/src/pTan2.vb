@@ -105,6 +105,7 @@ Public Class pTan2
                 If Not (stLine.Trim = "") Then
 
                     strData = stLine
+                    DenDate = 受渡.MidB(strData, 13, 12)
                     If (Year() & Month() & Day() & GetOdds()) > Manual Then
                         Exit Do
                     End If
@@ -140,6 +141,7 @@ Public Class pTan2
             End If
             ' Slot 0 stays empty. Records sit at 1..kz, which is the range KS_READ expects.
             ReDim Preserve strOdds(kz)
+            objStream.Close()
             objStream = New System.IO.StreamReader(Yomi, System.Text.Encoding.Default)
 
             Do Until (objStream.EndOfStream)
@@ -270,7 +272,7 @@ Public Class pTan2
 		retText = ""
 
         If InStr(Start(), ":") Then
-            retText = Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":"))
+            retText = Trim(Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":")))
             Select Case Len(retText)
                 Case 3
                     retText = "0" & retText
@@ -314,6 +316,7 @@ Public Class pTan2
 		End If
 	End Function
     Public Function Grade() As String
+        retText = ""
         Dim JokenText As String = Joken()
 
         If JokenText = "G1 ｵｰﾌﾟﾝ" Then
@@ -401,17 +404,15 @@ Public Class pTan2
         ReDim SrtOdz(kz, 3)
         ReDim Odz(kz)
 
-        ' Pairs whose odds read as zero leave their row unset before sorting.
+        ' Pairs whose odds read as zero get 99999.9, so they sort last.
         For i = 1 To kz
-            If Val(zOdds(i)) <> 0 Then
-                If Val(zOdds(i)) = 0 Then
-                    SrtOdz(i, 1) = "99999.9"
-                Else
-                    SrtOdz(i, 1) = Val(zOdds(i)).ToString
-                End If
-                SrtOdz(i, 2) = zUma1(i)
-                SrtOdz(i, 3) = zUma2(i)
+            If Val(zOdds(i)) = 0 Then
+                SrtOdz(i, 1) = "99999.9"
+            Else
+                SrtOdz(i, 1) = Val(zOdds(i)).ToString
             End If
+            SrtOdz(i, 2) = zUma1(i)
+            SrtOdz(i, 3) = zUma2(i)
         Next
         Srt.Sort_Min(SrtOdz, kz, 1, 3)
         For i = 1 To kz

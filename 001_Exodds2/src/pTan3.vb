@@ -102,6 +102,7 @@ Public Class pTan3
                 D = Read.ReadLine()
                 If D.Trim <> "" Then
                     strData = D
+                    DenDate = MidB(strData, 13, 12)
 
                     If Year() & Month() & Day() & GetOdds() > Manual Then
                         Exit Do
@@ -138,6 +139,7 @@ Public Class pTan3
             ' strOdds is 1-based and slot 0 stays Nothing, so KS_READ expects 1..Count().
             ReDim Preserve strOdds(kz)
 
+            objA.Close()
             objA = New System.IO.StreamReader(Yomi, System.Text.Encoding.Default)
             Do Until objA.EndOfStream
                 k = k + 1
@@ -289,7 +291,7 @@ Public Class pTan3
         ' InStr returns 0 when there is no colon, so a start time without ":" gives an empty
         ' string.
         If InStr(Start(), ":") <> Nothing Then
-            retText = Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":"))
+            retText = Trim(Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":")))
             ' "9:30" becomes "930" and is padded to "0930". "15:40" gives "1540". Any other length
             ' gives "0000".
             Select Case Len(retText)
@@ -380,7 +382,7 @@ Public Class pTan3
                         ' high.
                         ttt = 99999.9
                     Else
-                        ttt = Val(Odds(i, j, k))
+                        ttt = sss
                     End If
                     Total = Total + ttt
 
@@ -417,18 +419,16 @@ Public Class pTan3
         ReDim SrtOdz(kz, 4)
         ReDim Odz(kz)
         For i = 1 To kz
-            ' Combinations whose odds are zero or non-numeric leave their row empty.
-            If Val(zOdds(i)) <> 0 Then
-                Dim sss As Double = Val(zOdds(i))
-                If sss = 0 Then
-                    SrtOdz(i, 1) = "99999.9"
-                Else
-                    SrtOdz(i, 1) = Val(zOdds(i)).ToString()
-                End If
-                SrtOdz(i, 2) = zUma1(i)
-                SrtOdz(i, 3) = zUma2(i)
-                SrtOdz(i, 4) = zUma3(i)
+            ' Combinations whose odds are zero or non-numeric get 99999.9, so they sort last.
+            Dim sss As Double = Val(zOdds(i))
+            If sss = 0 Then
+                SrtOdz(i, 1) = "99999.9"
+            Else
+                SrtOdz(i, 1) = Val(zOdds(i)).ToString()
             End If
+            SrtOdz(i, 2) = zUma1(i)
+            SrtOdz(i, 3) = zUma2(i)
+            SrtOdz(i, 4) = zUma3(i)
         Next i
         Srt.Sort_Min(SrtOdz, kz, 1, 4)
         For i = 1 To kz

@@ -94,6 +94,7 @@ Public Class pUma
         Dim Line As String = objStreamReader.ReadLine()
         If Not Line.Trim = "" Then
           strData = Line
+          DenDate = MidB(strData, 13, 12)
           ' The yyyymmdd & hhmm key is compared to Manual as a string, so Manual needs the same
           ' 12-digit form. The loop keeps the first line whose key is greater than Manual. If no
           ' line is greater, the last non-blank line is kept.
@@ -133,6 +134,7 @@ Public Class pUma
         kz = kz - 1
       End If
       ReDim Preserve strOdds(kz)
+      objStreamReader.Close()
       objStreamReader = New System.IO.StreamReader(Yomi, System.Text.Encoding.Default)
       Do Until objStreamReader.EndOfStream
         ' strOdds is filled from index 1, so KS_READ expects 1 to Count. Element 0 stays empty.
@@ -290,7 +292,7 @@ Public Class pUma
     ' Drops the colon and pads to four digits, so "9:45" gives "0945". Any other length gives
     ' "0000", and no colon gives "".
     If InStr(Start(), ":") Then
-      retText = Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":"))
+      retText = Trim(Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":")))
       Select Case Len(retText)
         Case 3
           retText = "0" & retText
@@ -326,12 +328,13 @@ Public Class pUma
   End Function
 
   Public Function Grade() As String
+    retText = ""
     Select Case Joken()
-      Case "G1 ｵｰﾌﾟﾝ"
+      Case "G1"
         retText = "G1"
-      Case "G2 ｵｰﾌﾟﾝ"
+      Case "G2"
         retText = "G2"
-      Case "G3 ｵｰﾌﾟﾝ"
+      Case "G3"
         retText = "G3"
     End Select
     Return retText
@@ -417,17 +420,15 @@ Public Class pUma
     ReDim Odz(kz)
 
     For i = 1 To kz
-      ' Combinations with zero or non-numeric odds leave their sort row empty.
-      If Val(zOdds(i)) <> 0 Then
-        Dim xx As Double = Val(zOdds(i))
-        If xx = 0 Then
-          SrtOdz(i, 1) = "99999.9"
-        Else
-          SrtOdz(i, 1) = Val(zOdds(i)).ToString
-        End If
-        SrtOdz(i, 2) = zUma1(i)
-        SrtOdz(i, 3) = zUma2(i)
+      ' Combinations with zero or non-numeric odds get 99999.9, so they sort last.
+      Dim xx As Double = Val(zOdds(i))
+      If xx = 0 Then
+        SrtOdz(i, 1) = "99999.9"
+      Else
+        SrtOdz(i, 1) = Val(zOdds(i)).ToString
       End If
+      SrtOdz(i, 2) = zUma1(i)
+      SrtOdz(i, 3) = zUma2(i)
     Next
     Srt.Sort_Min(SrtOdz, kz, 1, 3)
     For i = 1 To kz

@@ -317,7 +317,7 @@ Public Class pWak
     Public Function Hasou() As String
         retText = ""
         If InStr(Start(), ":") Then
-            retText = Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":"))
+            retText = Trim(Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":")))
             Select Case Len(retText)
                 Case 3
                     retText = "0" & retText
@@ -370,9 +370,9 @@ Public Class pWak
     Public Function Grade() As String
         retText = ""
         Select Case Joken()
-            Case "G1" : retText = "G1"
-            Case "G2" : retText = "G2"
-            Case "G3" : retText = "G3"
+            Case "G1 ｵｰﾌﾟﾝ" : retText = "G1"
+            Case "G2 ｵｰﾌﾟﾝ" : retText = "G2"
+            Case "G3 ｵｰﾌﾟﾝ" : retText = "G3"
         End Select
         Grade = retText
     End Function
@@ -535,6 +535,7 @@ Public Class pWak
             OddsSort(i, 4) = i
             OddsSort(i, 5) = Val(Wakjun(i))
         Next
+        ReDim Me.TanSort(18), FklSort(18), FkhSort(36)
         Tansort = New Sort
         For i = 1 To 3
             Tansort = New Sort
@@ -553,8 +554,8 @@ Public Class pWak
                         Me.TanSort(pUma).Wak1 = intVal(OddsSort(j, 5).ToString)
                         SM1(1) = Val(OddsSort(j, 1))
                         ' Sisu = next runner's odds ÷ this runner's odds in sorted order, e.g. 2.0
-                        ' then 3.5 gives "1.75". The last runner, and pairs involving the 1000
-                        ' placeholder, get none.
+                        ' then 3.5 gives "1.75". The last runner, and pairs involving a
+                        ' placeholder (1000 win, 100 place), get none.
                         If t > j Then
                             If SM1(1) >= 1 And SM1(1) < 1000 Then
                                 SM1(2) = Val(OddsSort(j + 1, 1))
@@ -569,9 +570,9 @@ Public Class pWak
                         FklSort(pUma).Wak1 = intVal(OddsSort(j, 5).ToString)
                         SM1(1) = Val(OddsSort(j, 2))
                         If t > j Then
-                            If SM1(1) >= 1 And SM1(1) < 1000 Then
+                            If SM1(1) >= 1 And SM1(1) < 100 Then
                                 SM1(2) = Val(OddsSort(j + 1, 2))
-                                If SM1(2) > 1 And SM1(2) < 1000 Then
+                                If SM1(2) > 1 And SM1(2) < 100 Then
                                     FklSort(pUma).Sisu = (SM1(2) / SM1(1)).ToString("0.00")
                                 End If
                             End If
@@ -582,9 +583,9 @@ Public Class pWak
                         FkhSort(pUma).Wak1 = intVal(OddsSort(j, 5).ToString)
                         SM1(1) = Val(OddsSort(j, 3))
                         If t > j Then
-                            If SM1(1) >= 1 And SM1(1) < 1000 Then
+                            If SM1(1) >= 1 And SM1(1) < 100 Then
                                 SM1(2) = Val(OddsSort(j + 1, 3))
-                                If SM1(2) > 1 And SM1(2) < 1000 Then
+                                If SM1(2) > 1 And SM1(2) < 100 Then
                                     FkhSort(pUma).Sisu = (SM1(2) / SM1(1)).ToString("0.00")
                                 End If
                             End If
@@ -772,15 +773,15 @@ Public Class pWak
     End Function
 
     Public Function SrtOdds(ByVal Index As Integer) As String
-        SrtOdds = Format(WakSort(Index).Odds, "0.0")
+        SrtOdds = Format(Odz(Index).Odds, "0.0")
     End Function
 
     Public Function SrtWak1(ByVal Index As Integer) As Integer
-        SrtWak1 = WakSort(Index).Wak1
+        SrtWak1 = Odz(Index).Uma1
     End Function
 
     Public Function SrtWak2(ByVal Index As Integer) As Integer
-        SrtWak2 = WakSort(Index).Wak2
+        SrtWak2 = Odz(Index).Uma2
     End Function
 
     ''' <summary>

@@ -224,7 +224,22 @@ Public Class Range
 
     Public Property ColumnWidth As Object
     Public Property HorizontalAlignment As Object
+    Private Merged As Object
+
+    ''' <summary>Set True, the range keeps only its first cell's value, as a merged cell does.</summary>
     Public Property MergeCells As Object
+        Get
+            Return Merged
+        End Get
+        Set(v As Object)
+            Merged = v
+            If CBool(v) Then
+                Dim First As Object = Value
+                Clear()
+                If First IsNot Nothing Then Value = First
+            End If
+        End Set
+    End Property
     Public Property NumberFormatLocal As Object
     Public ReadOnly Property Interior As New Interior
     Public ReadOnly Property Font As New Font
