@@ -232,4 +232,57 @@ Public Class ExoddsTests
         Assert.Equal({"02", "12", "01-02-03", "    12,340"}, {py.Kaiji, py.Nichi, py.Tan3(1), py.Tan3Pay(1)})
     End Sub
 
+    ' iPatodds2's readers, which add the extension themselves, on the same files.
+    <Fact>
+    Public Sub IPatoddsReadersTakeTheChosenSnapshotAndAnswerForTheFileLoaded()
+        Dim d As String = TempDir()
+        WriteRace(d, "東京20240526R01", 9)
+        WriteRace(d, "東京20240526R11", 8)
+        Dim f As String = d & "東京20240526R11"
+        Dim t2 As New iPatodds2.pTan2, t3 As New iPatodds2.pTan3, um As New iPatodds2.pUma, f3 As New iPatodds2.pFuk3, wd As New iPatodds2.pWide
+        t2.Pat_Time(f, "202405261400")
+        t3.Pat_Time(f, "202405261400")
+        um.Pat_Time(f, "202405261400")
+        f3.Pat_Time(f, "202405261400")
+        wd.Pat_Time(f, "202405261400")
+        ' Week leaves the date in the getters' shared text (OddsTime would need the meetings loaded).
+        Dim W As String = New Date(2024, 5, 26).ToString("ddd")
+        Assert.Equal({"1500", W, "G1", "1500", W, "G1", "1500", W, "G1", "1500", W, "G1", "1500", W, "G1"},
+                     {t2.GetOdds, t2.Week, t2.Grade, t3.GetOdds, t3.Week, t3.Grade, um.GetOdds, um.Week, um.Grade, f3.GetOdds, f3.Week, f3.Grade, wd.GetOdds, wd.Week, wd.Grade})
+        t3.Odds_Ninki(8)
+        Assert.Equal({8, 1, 2, 3, 4, 5, 6, 7}, Enumerable.Range(1, 8).Select(Function(i) t3.RankUma(i)))
+
+        ' Pair 1-2's odds whole; the bracket pair sort reachable; over two races no win ratio to the
+        ' last favourite, and none to runner 8's missing place odds.
+        Dim tn As New iPatodds2.pTan, wk As New iPatodds2.pWak
+        tn.Pat_Odds(f)
+        wk.Pat_Odds(d & "東京20240526R01")
+        wk.Odds_Ninki_Sort()
+        wk.Pat_Odds(f)
+        wk.Odds_Ninki_Sort()
+        Assert.Equal({"  12.2", "G1", "1", "2", Nothing, Nothing}, {tn.Wak2(1, 2), tn.Grade, CStr(wk.SrtWak1(1)), CStr(wk.SrtWak2(1)), wk.SrtTanSisu(8), wk.SrtFukLSisu(7)})
+
+        For Each ext In {".wak", ".tan"}
+            IO.File.WriteAllText(f & ext, IO.File.ReadAllText(f & ext).Replace("G1 ｵｰﾌﾟﾝ", "3歳ｵｰﾌﾟﾝ").Replace(" 01-02  12.2", " 01-02      "))
+        Next
+        tn.Pat_Odds(f)
+        wk.Pat_Odds(f)
+        t2.Pat_Odds(f)
+        t2.Odds_Ninki_Sort()
+        Assert.Equal({W, "", W, "", "13.2", "99999.9"}, {tn.Week, tn.Grade, wk.Week, wk.Grade, t2.SrtOdds(1), t2.SrtOdds(56)})
+
+        Dim sei As New iPatodds2.pSei, den As New iPatodds2.pDen
+        sei.Pat_Sei(f)
+        den.Pat_Den(f)
+        sei.Pat_Sei(f & "x")
+        den.Pat_Den(f & "x")
+        Assert.Equal({False, False}, {sei.FileExists, den.FileExists})
+        Assert.Equal({"", ""}, {sei.Tosu, den.Bamei(1)})
+
+        IO.File.WriteAllText(d & "東京20240526.pay2", StrFont("東京", 4) & "0212" & "20240526" & " 11R" & Space(504) & " 010203" & StrMoji("12,340", 10) & Space(300) & vbCrLf)
+        Dim py As New iPatodds2.pPay
+        py.Pat_Pay(d & "東京20240526", 1)
+        Assert.Equal({"02", "12", "01-02-03", "    12,340"}, {py.Kaiji, py.Nichi, py.Tan3(1), py.Tan3Pay(1)})
+    End Sub
+
 End Class

@@ -25,9 +25,10 @@ Public Class pDen
 
     Public Sub Pat_Den(ByVal Yomi As String)
         strData = ""
+        DenFile = False
+        DenBamei = ""
 
-        ' When the file is missing, strData is left empty. DenFile is only ever set here, and only
-        ' to True.
+        ' When the file is missing, strData and DenBamei are left empty and FileExists is False.
         If System.IO.File.Exists(Yomi & ".den") Then
 
             ' Encoding.Default is the system ANSI code page, so the byte offsets below count bytes

@@ -140,6 +140,7 @@ Public Class pFuk3
                 Dim line As String = sr.ReadLine()
                 If line.Trim <> "" Then
                     strData = line
+                    DenDate = MidB(strData, 13, 12)
                     If Year() + Month() + Day() + GetOdds() > Manual Then Exit While
                 End If
             End While
@@ -356,7 +357,7 @@ Public Class pFuk3
         retText = ""
         If InStr(Start, ":") <> 0 Then
 
-            retText = Left(Start, InStr(Start, ":") - 1) + Right(Start, Len(Start) - InStr(Start, ":"))
+            retText = Trim(Left(Start, InStr(Start, ":") - 1) + Right(Start, Len(Start) - InStr(Start, ":")))
 
             Select Case Len(retText)
                 Case 3
@@ -407,17 +408,18 @@ Public Class pFuk3
 
 
     Public Function Grade() As String
+        retText = ""
 
         Dim strTmp As String
 
         strTmp = Joken()
 
         Select Case strTmp
-            Case "G1 ｵｰﾌﾟﾝ"
+            Case "G1"
                 retText = "G1"
-            Case "G2 ｵｰﾌﾟﾝ"
+            Case "G2"
                 retText = "G2"
-            Case "G3 ｵｰﾌﾟﾝ"
+            Case "G3"
                 retText = "G3"
         End Select
 
@@ -512,23 +514,21 @@ Public Class pFuk3
         ReDim Odz(kz)
 
         For i = 1 To kz
-            ' Rows with blank or zero odds are left empty in SrtOdz.
-            If Val(zOdds(i)) <> 0 Then
+            ' Rows with blank or zero odds get 99999.9 in SrtOdz, so they sort last.
 
-                Dim Odds As Double = Val(zOdds(i))
+            Dim Odds As Double = Val(zOdds(i))
 
-                If Odds = 0 Then
-                    SrtOdz(i, 1) = "99999.9"
-                Else
-                    SrtOdz(i, 1) = Val(zOdds(i)).ToString()
-
-                End If
-
-                SrtOdz(i, 2) = zUma1(i)
-                SrtOdz(i, 3) = zUma2(i)
-                SrtOdz(i, 4) = zUma3(i)
+            If Odds = 0 Then
+                SrtOdz(i, 1) = "99999.9"
+            Else
+                SrtOdz(i, 1) = Val(zOdds(i)).ToString()
 
             End If
+
+            SrtOdz(i, 2) = zUma1(i)
+            SrtOdz(i, 3) = zUma2(i)
+            SrtOdz(i, 4) = zUma3(i)
+
 
         Next
 

@@ -54,11 +54,13 @@ Public Class pPay
 
             strData = sr.ReadToEnd()
 
-            ' Only the last CRLF-separated element is kept, so earlier records in the file are not
-            ' read here.
+            ' Only the last CRLF-separated record is kept, so earlier records in the file are not
+            ' read here. A file ending in CRLF leaves an empty last element, so the line before it
+            ' is taken.
             Dim strList As String() = Split(strData, vbCrLf)
             kz = strList.GetUpperBound(0)
             strData = strList(kz)
+            If kz > 0 And strData.Trim = "" Then strData = strList(kz - 1)
 
             sr.Close()
 
@@ -94,13 +96,13 @@ Public Class pPay
     Public Function Kaiji() As String
 
 
-        Return MidB(DenBaba, 9, 2)
+        Return MidB(DenBaba, 5, 2)
 
     End Function
     Public Function Nichi() As String
 
 
-        Return MidB(DenBaba, 11, 2)
+        Return MidB(DenBaba, 7, 2)
 
     End Function
 

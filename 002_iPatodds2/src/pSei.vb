@@ -36,10 +36,14 @@ Public Class pSei
 
     ''' <summary>
     ''' Yomi is the path without extension; ".sei2" is appended. When the file is absent, nothing is
-    ''' loaded and every slice below stays unassigned.
+    ''' loaded, FileExists is False and every slice below stays empty.
     ''' </summary>
     Public Sub Pat_Sei(ByVal Yomi As String)
         strData = ""
+        SeiFile = False
+        DenBaba = "" : DenDate = "" : DenText = "" : strSei = ""
+        strTan = "" : strFuk = "" : strWak = "" : strUma = "" : strUmaTan = ""
+        strWide = "" : strSanFuk = "" : strSanTan = "" : strHenkan = ""
         If System.IO.File.Exists(Yomi & ".sei2") Then
             Dim sr As New System.IO.StreamReader(Yomi & ".sei2", System.Text.Encoding.Default)
             strData = sr.ReadToEnd()

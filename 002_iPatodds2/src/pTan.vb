@@ -152,7 +152,7 @@ Public Class pTan
     End Function
     Public Function Joken() As String
         Dim ss As String
-        ss = Trim(MidB(strData, 58, 10))
+        ss = Trim(MidB(strData, 82, 10))
         If ss = "G1 ｵｰﾌﾟﾝ" Then Joken = "G1" : Exit Function
         If ss = "G2 ｵｰﾌﾟﾝ" Then Joken = "G2" : Exit Function
         If ss = "G3 ｵｰﾌﾟﾝ" Then Joken = "G3" : Exit Function
@@ -190,7 +190,7 @@ Public Class pTan
         ' "9:40" becomes "0940" and "10:05" becomes "1005". Any other length gives "0000". A start
         ' time with no colon returns "".
         If InStr(Start(), ":") Then
-            retText = Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":"))
+            retText = Trim(Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":")))
             Select Case Len(retText)
                 Case 3
                 retText = "0" & retText
@@ -230,11 +230,12 @@ Public Class pTan
         End If
     End Function
     Public Function Grade() As String
+        retText = ""
         Dim ss As String
         ss = Joken()
-        If ss = "G1 ｵｰﾌﾟﾝ" Then retText = "G1" : Return retText
-        If ss = "G2 ｵｰﾌﾟﾝ" Then retText = "G2" : Return retText
-        If ss = "G3 ｵｰﾌﾟﾝ" Then retText = "G3" : Return retText
+        If ss = "G1" Then retText = "G1" : Return retText
+        If ss = "G2" Then retText = "G2" : Return retText
+        If ss = "G3" Then retText = "G3" : Return retText
         Grade = retText
     End Function
     Public Function OddsTime() As String
@@ -273,34 +274,34 @@ Public Class pTan
         Dim Index As Integer = Wods(u1, u2)
         ' Not binds tighter than And, so this accepts only u1 and u2 both in 1..8.
         If Not u1 <= 0 And u1 <= 8 And u2 > 0 And u2 <= 8 Then
-            ' Bracket pair slots are 10 characters wide and start after offset 550. For slot 1
-            ' this field is at 552, the Wak1 field at 554 and the Wak2 field at 555.
-            retText = MidB(strOdds, 10 * Index - 8 + 550, 1)
+            ' Bracket pair slots are 10 characters wide and start after offset 378. For slot 1
+            ' this field is at 380, the Wak1 field at 382 and the Wak2 field at 383.
+            retText = MidB(strOdds, 10 * Index - 8 + 378, 1)
         End If
         Wak = retText
     End Function
     Public Function Wak1(u1 As Integer, u2 As Integer) As String
         Dim Index As Integer = Wods(u1, u2)
         If Not u1 <= 0 And u1 <= 8 And u2 > 0 And u2 <= 8 Then
-            retText = MidB(strOdds, 10 * Index - 6 + 550, 1)
+            retText = MidB(strOdds, 10 * Index - 6 + 378, 1)
         End If
         Wak1 = retText
     End Function
     Public Function Wak2(u1 As Integer, u2 As Integer) As String
         Dim Index As Integer = Wods(u1, u2)
         If Not u1 <= 0 And u1 <= 8 And u2 > 0 And u2 <= 8 Then
-            retText = MidB(strOdds, 10 * Index - 5 + 550, 1)
+            retText = MidB(strOdds, 10 * Index - 5 + 378, 6)
         End If
         Wak2 = retText
     End Function
     Public Function zWak(Index As Integer) As String
-        zWak = MidB(strOdds, 10 * Index - 8 + 550, 1)
+        zWak = MidB(strOdds, 10 * Index - 8 + 378, 1)
     End Function
     Public Function zWak1(Index As Integer) As String
-        zWak1 = MidB(strOdds, 10 * Index - 6 + 550, 1)
+        zWak1 = MidB(strOdds, 10 * Index - 6 + 378, 1)
     End Function
     Public Function zWak2(Index As Integer) As String
-        zWak2 = MidB(strOdds, 10 * Index - 5 + 550, 6)
+        zWak2 = MidB(strOdds, 10 * Index - 5 + 378, 6)
     End Function
     Public Function RankTan(Index As Integer) As String
         RankTan = retText

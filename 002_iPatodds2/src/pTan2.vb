@@ -76,6 +76,7 @@ Public Class pTan2
                     ' last non-blank line read.
                     If strLine.Trim <> "" Then
                         strData = strLine
+                        DenDate = 受渡.MidB(strData, 13, 12)
                         If (Year() + Month() + Day() + GetOdds()) > Manual Then
                             Exit Do
                         End If
@@ -188,7 +189,7 @@ Public Class pTan2
         If InStr(Start, ":") <> 0 Then
             ' Removes the colon, so "9:45" becomes "945" and is padded to "0945", and "10:05"
             ' becomes "1005". Any other length gives "0000", and no colon gives "".
-            retText = Left(Start, InStr(Start, ":") - 1) & Right(Start, Len(Start) - InStr(Start, ":"))
+            retText = Trim(Left(Start, InStr(Start, ":") - 1) & Right(Start, Len(Start) - InStr(Start, ":")))
             Select Case Len(retText)
                 Case 3
                     retText = "0" & retText
@@ -228,12 +229,13 @@ Public Class pTan2
         End If
     End Function
     Public Function Grade() As String
+        retText = ""
         Select Case Joken()
-            Case "G1 ｵｰﾌﾟﾝ"
+            Case "G1"
                 retText = "G1"
-            Case "G2 ｵｰﾌﾟﾝ"
+            Case "G2"
                 retText = "G2"
-            Case "G3 ｵｰﾌﾟﾝ"
+            Case "G3"
                 retText = "G3"
         End Select
         Return retText
@@ -302,15 +304,13 @@ Public Class pTan2
         ' Resized to the pair count, replacing the declared 154 entries.
         ReDim Odz(kz)
         For i = 1 To kz
-            If Val(zOdds(i)) <> 0 Then
-                If Val(zOdds(i)) = 0 Then
-                    SrtOdz(i, 1) = "99999.9"
-                Else
-                    SrtOdz(i, 1) = Val(zOdds(i)).ToString
-                End If
-                SrtOdz(i, 2) = zUma1(i)
-                SrtOdz(i, 3) = zUma2(i)
+            If Val(zOdds(i)) = 0 Then
+                SrtOdz(i, 1) = "99999.9"
+            Else
+                SrtOdz(i, 1) = Val(zOdds(i)).ToString
             End If
+            SrtOdz(i, 2) = zUma1(i)
+            SrtOdz(i, 3) = zUma2(i)
         Next
         Srt.Sort_Min(SrtOdz, kz, 1, 3)
         For i = 1 To kz

@@ -93,6 +93,7 @@ Public Class pTan3
                 Dim sLine As String = sr.ReadLine()       '入力ファイルを１行読み込み
                 If sLine.Trim <> "" Then
                     strData = sLine
+                    DenDate = MidB(strData, 13, 12)
                     ' strData keeps the line that ended the loop. If no line ends it, strData
                     ' keeps the last non-blank line.
                     If Year() & Month() & Day() & GetOdds() > Manual Then
@@ -229,7 +230,7 @@ Public Class pTan3
         ' Removes the colon and pads to four digits, so "9:45" becomes "0945". Other lengths give
         ' "0000", and no colon gives "".
         If InStr(Start, ":", CompareMethod.Text) <> 0 Then
-            retText = Left(Start, InStr(Start, ":", CompareMethod.Text) - 1) & Right(Start, Len(Start) - InStr(Start, ":", CompareMethod.Text))
+            retText = Trim(Left(Start, InStr(Start, ":", CompareMethod.Text) - 1) & Right(Start, Len(Start) - InStr(Start, ":", CompareMethod.Text)))
             Select Case Len(retText)
                 Case 3
                     retText = "0" & retText
@@ -261,12 +262,13 @@ Public Class pTan3
     End Function
 
     Public Function Grade() As String
+        retText = ""
         Dim strJoken As String = Joken()
-        If strJoken = "G1 ｵｰﾌﾟﾝ" Then
+        If strJoken = "G1" Then
             retText = "G1"
-        ElseIf strJoken = "G2 ｵｰﾌﾟﾝ" Then
+        ElseIf strJoken = "G2" Then
             retText = "G2"
-        ElseIf strJoken = "G3 ｵｰﾌﾟﾝ" Then
+        ElseIf strJoken = "G3" Then
             retText = "G3"
         End If
         Return retText
@@ -303,7 +305,7 @@ Public Class pTan3
                     If Odz2 = 0# Then
                         Odz1 = 99999.9
                     Else
-                        Odz1 = Val(Odds(i, j, k))
+                        Odz1 = Odz2
                     End If
                     Odz3 = Odz3 + Odz1
                     If Not Odds(i, j, k).Trim = "" Then
@@ -339,19 +341,17 @@ Public Class pTan3
         ReDim Odz(kz)
         'オッズ情報のソート処理を行う
         For i = 1 To kz
-            ' Rows whose odds read as zero are left empty in the buffer before sorting.
-            If Val(zOdds(i)) <> 0 Then
-                ' This local Odz shadows the array field for the rest of the block.
-                Dim Odz As Double = Val(zOdds(i))
-                If Odz = 0# Then
-                    SrtOdz(i, 1) = "99999.9"
-                Else
-                    SrtOdz(i, 1) = Val(zOdds(i)).ToString
-                End If
-                SrtOdz(i, 2) = zUma1(i)
-                SrtOdz(i, 3) = zUma2(i)
-                SrtOdz(i, 4) = zUma3(i)
+            ' Rows whose odds read as zero get 99999.9 in the buffer, so they sort last.
+            ' This local Odz shadows the array field for the rest of the block.
+            Dim Odz As Double = Val(zOdds(i))
+            If Odz = 0# Then
+                SrtOdz(i, 1) = "99999.9"
+            Else
+                SrtOdz(i, 1) = Val(zOdds(i)).ToString
             End If
+            SrtOdz(i, 2) = zUma1(i)
+            SrtOdz(i, 3) = zUma2(i)
+            SrtOdz(i, 4) = zUma3(i)
         Next i
         ' The array field Odz is filled from the sorted buffer so that SrtOdds and SrtUma1/2 read
         ' by sorted position.

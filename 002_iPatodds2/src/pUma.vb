@@ -105,6 +105,7 @@ Public Class pUma
                 ' the loop stops.
                 If Tmp.Trim <> "" Then
                     strData = Tmp
+                    DenDate = MidB(strData, 13, 12)
                     ' Option Compare Text makes this a text comparison, not a numeric one.
                     If Year() & Month() & Day() & GetOdds() > Manual Then Exit While
                 End If
@@ -245,7 +246,7 @@ Public Class pUma
         If InStr(Start, ":") Then
             ' Removes the colon, for example "15:40" becomes "1540". With no colon the result is
             ' "", and a length other than 3 or 4 gives "0000".
-            retText = Left(Start, InStr(Start, ":") - 1) & Right(Start, Len(Start) - InStr(Start, ":"))
+            retText = Trim(Left(Start, InStr(Start, ":") - 1) & Right(Start, Len(Start) - InStr(Start, ":")))
             Select Case Len(retText)
                 Case 3
                     retText = "0" & retText
@@ -286,14 +287,15 @@ Public Class pUma
     End Function
 
     Function Grade() As String
+        retText = ""
 
         Dim Tmp As String = Joken()
 
-        If Tmp = "G1 ｵｰﾌﾟﾝ" Then
+        If Tmp = "G1" Then
             retText = "G1"
-        ElseIf Tmp = "G2 ｵｰﾌﾟﾝ" Then
+        ElseIf Tmp = "G2" Then
             retText = "G2"
-        ElseIf Tmp = "G3 ｵｰﾌﾟﾝ" Then
+        ElseIf Tmp = "G3" Then
             retText = "G3"
         End If
 
@@ -385,17 +387,15 @@ Public Class pUma
         ReDim Odz(kz)
 
         For i = 1 To kz
-            ' Pairs with zero or unparseable odds leave their row empty.
-            If Val(zOdds(i)) <> 0 Then
-                ev = Val(zOdds(i))
-                If ev = 0 Then
-                    SrtOdz(i, 1) = "99999.9"
-                Else
-                    SrtOdz(i, 1) = Val(zOdds(i)).ToString
-                End If
-                SrtOdz(i, 2) = zUma1(i)
-                SrtOdz(i, 3) = zUma2(i)
+            ' Pairs with zero or unparseable odds get 99999.9, so they sort last.
+            ev = Val(zOdds(i))
+            If ev = 0 Then
+                SrtOdz(i, 1) = "99999.9"
+            Else
+                SrtOdz(i, 1) = Val(zOdds(i)).ToString
             End If
+            SrtOdz(i, 2) = zUma1(i)
+            SrtOdz(i, 3) = zUma2(i)
         Next i
 
         Srt.Sort_Min(SrtOdz, kz, 1, 3)

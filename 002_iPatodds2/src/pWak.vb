@@ -249,7 +249,7 @@ Public Class pWak
         If InStr(Start(), ":") <> 0 Then
             ' Drops the colon and pads to four digits, e.g. "9:55" becomes "0955". Other lengths
             ' give "0000", and no colon gives "".
-            retText = Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":"))
+            retText = Trim(Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":")))
             Select Case Len(retText)
                 Case 3
                     retText = "0" & retText
@@ -284,6 +284,7 @@ Public Class pWak
     End Function
 
     Public Function Grade() As String
+        retText = ""
         Dim Joken As String = Me.Joken
         If Joken = "G1 ｵｰﾌﾟﾝ" Then
             retText = "G1"
@@ -448,6 +449,7 @@ Public Class pWak
 
         Next
 
+        ReDim TanSort(18), FklSort(18), FkhSort(36)
         Srt = New Sort
 
         For i = 1 To 3
@@ -484,9 +486,9 @@ Public Class pWak
                         FklSort(uNo).Uma1 = 受渡.intVal(uOz(j, 4).ToString)
                         FklSort(uNo).Wak1 = 受渡.intVal(uOz(j, 5).ToString)
                         uOdz = Val(uOz(j, 2))
-                        If t > j And uOdz >= 1.0 And uOdz < 1000.0 Then
+                        If t > j And uOdz >= 1.0 And uOdz < 100.0 Then
                             uFkl = Val(uOz(j + 1, 2))
-                            If uFkl > 1.0 And uFkl < 1000.0 Then
+                            If uFkl > 1.0 And uFkl < 100.0 Then
                                 FklSort(uNo).Sisu = (uFkl / uOdz).ToString("0.00")
                             End If
                         End If
@@ -495,9 +497,9 @@ Public Class pWak
                         FkhSort(uNo).Uma1 = 受渡.intVal(uOz(j, 4).ToString)
                         FkhSort(uNo).Wak1 = 受渡.intVal(uOz(j, 5).ToString)
                         uOdz = Val(uOz(j, 3))
-                        If t > j And uOdz >= 1.0 And uOdz < 1000.0 Then
+                        If t > j And uOdz >= 1.0 And uOdz < 100.0 Then
                             uFkl = Val(uOz(j + 1, 3))
-                            If uFkl > 1.0 And uFkl < 1000.0 Then
+                            If uFkl > 1.0 And uFkl < 100.0 Then
                                 FkhSort(uNo).Sisu = (uFkl / uOdz).ToString("0.00")
                             End If
                         End If
@@ -682,15 +684,15 @@ Public Class pWak
     End Function
 
     Public Function SrtOdds(ByVal Index As Integer) As String
-        Return Format(WakSort(Index).Odds, "0.0")
+        Return Format(Odz(Index).Odds, "0.0")
     End Function
 
     Public Function SrtWak1(ByVal Index As Integer) As Integer
-        Return (WakSort(Index).Wak1)
+        Return (Odz(Index).Uma1)
     End Function
 
     Public Function SrtWak2(ByVal Index As Integer) As Integer
-        Return (WakSort(Index).Wak2)
+        Return (Odz(Index).Uma2)
     End Function
 
     ''' <summary>

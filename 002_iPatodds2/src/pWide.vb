@@ -80,6 +80,7 @@ Public Class pWide
                 Dim flDat As String = sR.ReadLine
                 If flDat.Trim <> "" Then
                     strData = flDat
+                    DenDate = MidB(strData, 13, 12)
                     If Year() & Month() & Day() & GetOdds() > Manual Then
                         Exit Do
                     End If
@@ -246,7 +247,7 @@ Public Class pWide
         Else
             ' This removes the colon and left-pads to four characters. "9:40" gives "0940" and
             ' "10:25" gives "1025". Any other length gives "0000", and a missing colon gives "".
-            retText = Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":"))
+            retText = Trim(Left(Start(), InStr(Start(), ":") - 1) & Right(Start(), Len(Start()) - InStr(Start(), ":")))
             Select Case Len(retText)
                 Case 3
                     retText = "0" & retText
@@ -276,12 +277,13 @@ Public Class pWide
         End If
     End Function
     Function Grade() As String
+        retText = ""
         Dim washi As String = Joken()
-        If washi = "G1 ｵｰﾌﾟﾝ" Then
+        If washi = "G1" Then
             retText = "G1"
-        ElseIf washi = "G2 ｵｰﾌﾟﾝ" Then
+        ElseIf washi = "G2" Then
             retText = "G2"
-        ElseIf washi = "G3 ｵｰﾌﾟﾝ" Then
+        ElseIf washi = "G3" Then
             retText = "G3"
         End If
         Return retText
@@ -357,17 +359,15 @@ Public Class pWide
         ReDim SrtOdz(kz, 3)
         ReDim Odz(kz)
         For i = 1 To kz
-            ' Pairs whose odds read as 0 or blank get no row, so their SrtOdz cells stay Nothing.
-            If Val(zOdds(i)) <> 0 Then
-                Dim intOdds As Double = Val(zOdds(i))
-                If intOdds = 0 Then
-                    SrtOdz(i, 1) = "9999.9"
-                Else
-                    SrtOdz(i, 1) = Val(zOdds(i)).ToString
-                End If
-                SrtOdz(i, 2) = zUma1(i)
-                SrtOdz(i, 3) = zUma2(i)
+            ' Pairs whose odds read as 0 or blank get 9999.9, so they sort last.
+            Dim intOdds As Double = Val(zOdds(i))
+            If intOdds = 0 Then
+                SrtOdz(i, 1) = "9999.9"
+            Else
+                SrtOdz(i, 1) = Val(zOdds(i)).ToString
             End If
+            SrtOdz(i, 2) = zUma1(i)
+            SrtOdz(i, 3) = zUma2(i)
         Next i
         Srt.Sort_Min(SrtOdz, kz, 1, 3)
         For i = 1 To kz
