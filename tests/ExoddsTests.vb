@@ -94,6 +94,8 @@ Public Class ExoddsTests
     Public Sub SettingsDialogOpensWithoutSettingsAndItsFoldersAreUsedNextStart()
         Dim odz As String = TempDir(), xls As String = TempDir(), shown As Integer = 0
         IO.File.Delete(AppPath() & "Exodds2.ini.config")
+        ' iPatodds2's settings without a dirOdz leave the folders to the dialog too.
+        IO.File.WriteAllText(AppPath() & "iPatodds2.ini.config", "<SetConfing />")
         Dim dlg = Global.Exodds2.My.MyProject.Forms.frmSet
         AddHandler dlg.VisibleChanged, Sub()
                                            If Not dlg.Visible Then Exit Sub
@@ -106,6 +108,7 @@ Public Class ExoddsTests
         OdzPath = ""
         xlsPath = ""
         Confing_Open()
+        IO.File.Delete(AppPath() & "iPatodds2.ini.config")
         Assert.Equal(1, shown)
         Assert.Equal({odz, xls}, {OdzPath, xlsPath})
     End Sub
