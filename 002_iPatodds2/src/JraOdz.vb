@@ -207,6 +207,7 @@ Module JraOdz
             S工iｽA_此K = SA_TASTE1(i_HtmlYomi)
 
             Call ログイン.HtmPost(strAddress, "cname=" & S工iｽA_此K)
+            HtmlDocmnt_Teg = frmIE.WebBrowser1.Document
             S工iｽA_HTML = HtmlDocmnt_Teg.Body.OuterHtml
             ' Parsed as (InStr = 0) = False, so this is true when the text is present.
             If InStr(S工iｽA_HTML, Striki_ranzy_Teg, CompareMethod.Text) = 0 = False Then

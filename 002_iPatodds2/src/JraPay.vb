@@ -143,7 +143,7 @@ Module JraPay
                 URL = "http://jra.jp/JRADB/accessD.html"                     '馬柱指定
                 HtmPost(URL, "cname=" & UR)
 
-                Yomi = .Body.OuterHtml
+                Yomi = frmIE.WebBrowser1.Document.Body.OuterHtml
                 ' Only pages that carry both notices, no winning bet and heavily concentrated
                 ' betting, are parsed. PAY_INFO reads the page currently loaded in the browser.
                 If InStr(Yomi, TEST0) <> 0 And InStr(Yomi, TEST1) <> 0 Then                '返還馬番

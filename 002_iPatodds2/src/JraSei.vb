@@ -147,6 +147,7 @@ Module JraSei
             WB1H = tmp4(BabaNo)
             Url = "http://jra.jp/JRADB/accessS.html"
             ログイン.HtmPost(Url, "cname=" & WB1H)
+            htd = frmIE.WebBrowser1.Document
 
             WB1H = htd.Body.OuterHtml
 

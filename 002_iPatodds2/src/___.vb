@@ -70,6 +70,7 @@ Module 倶楽部
                 ' contain no '&', '=' or other reserved characters.
                 postData = "inetid=" + inetid.getAttribute("value", 0).ToString + "&uh=" + uh.getAttribute("value", 0).ToString + "&g=" + g.getAttribute("value", 0).ToString
                 Call HtmPost(strURL, postData)
+                Doc = ie.Document
             End If
             ' UCase makes the search ignore case; it leaves the Japanese labels unchanged.
             htmStr = UCase(Doc.body.outerHTML)
@@ -95,6 +96,7 @@ Module 倶楽部
                 postData = "uh=" + uh.getAttribute("value", 0).ToString + "&inetid=" + inetid.getAttribute("value", 0).ToString + "&g=" + g.getAttribute("value", 0).ToString _
                     + "&u=" + inf.PatNum(1) + inf.PatNum(2) + inf.PatNum(3) + "&i=" + inf.PatNum(1) + "&p=" + inf.PatNum(2)
                 Call HtmPost(strURL, postData)
+                Doc = ie.Document
             End If
 
 
@@ -164,6 +166,7 @@ Module 倶楽部
                 strURL = "https://www.ipat.jra.go.jp/pw_080_i.cgi"
                 postData = "inetid=" + inetid.getAttribute("value", 0).ToString + "&uh=" + uh.getAttribute("value", 0).ToString + "&g=" + g.getAttribute("value", 0).ToString
                 Call HtmPost(strURL, postData)
+                Doc = ie.Document
             End If
             htmStr = UCase(Doc.body.outerHTML)
             If Not (InStr(htmStr, "加入者番号") = 0 Or InStr(htmStr, "暗証番号") = 0 Or InStr(htmStr, "P-ARS番号") = 0) Then
@@ -187,6 +190,7 @@ Module 倶楽部
                 ' Navigating to a JavaScript: address runs that script in the current page; the
                 ' empty post string makes it a plain navigation.
                 Call HtmPost("JavaScript:ToModernMenu()", "")
+                Doc = ie.Document
             End If
 
             '==ログイン2=

@@ -21,7 +21,7 @@ Namespace SHDocVw
             End Get
         End Property
 
-        ''' <summary>One document, as the WebBrowser's: a reference taken before a navigation sees the page that follows.</summary>
+        ''' <summary>A new document for each navigation, as the WebBrowser's: a reference taken before a navigation keeps the page it was taken from.</summary>
         Public ReadOnly Property Document As MSHTML.HTMLDocument
 
         ''' <summary>The page's title, empty for a page without one.</summary>
@@ -35,7 +35,7 @@ Namespace SHDocVw
         Public Sub Navigate(ByVal URL As String, Optional ByVal Flags As Object = Nothing, Optional ByVal TargetFrameName As Object = Nothing,
                             Optional ByVal PostData As Object = Nothing, Optional ByVal Headers As Object = Nothing)
             Browser.Navigate(URL, CStr(TargetFrameName), CType(PostData, Byte()), CStr(Headers))
-            If _Document Is Nothing Then _Document = New MSHTML.HTMLDocument(Browser.Document)
+            _Document = New MSHTML.HTMLDocument(Browser.Document)
         End Sub
 
         Public Sub Quit()

@@ -17,8 +17,8 @@ Public Class WebBrowser
 
     Public ReadOnly Property ReadyState As WebBrowserReadyState
     ''' <summary>
-    ''' One document for the control's life: each navigation loads the new page into it, so a
-    ''' reference taken before a navigation sees the page that follows.
+    ''' A new document for each navigation, as IE makes: a reference taken before a navigation
+    ''' keeps showing the page it was taken from.
     ''' </summary>
     Public ReadOnly Property Document As HtmlDocument
 
@@ -46,7 +46,7 @@ Public Class WebBrowser
         Catch ex As Net.WebException
             html = "<html><body>ページを表示できません</body></html>"
         End Try
-        If _Document Is Nothing Then _Document = New HtmlDocument
+        _Document = New HtmlDocument
         _Document.Load(html)
         _ReadyState = WebBrowserReadyState.Complete
     End Sub
