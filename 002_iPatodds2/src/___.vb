@@ -253,7 +253,8 @@ Module 倶楽部
                     ' DoEvents keeps the form responsive and lets the browser's events run while
                     ' polling.
                     DoEvents()
-                    If .ReadyState = SHDocVw.tagREADYSTATE.READYSTATE_COMPLETE Then
+                    ' Busy keeps the wait from ending on the previous page's complete state.
+                    If Not .Busy And .ReadyState = SHDocVw.tagREADYSTATE.READYSTATE_COMPLETE Then
                         '取得完了の場合処理を抜ける
                         resultFlg = True
                         Exit While

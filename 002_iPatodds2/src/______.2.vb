@@ -41,9 +41,10 @@ Module ログイン
                 If StopMode Then
                     Exit Do
                 End If
-                If .ReadyState = WebBrowserReadyState.Complete Then kid = True : Exit Do
+                If Not .IsBusy And .ReadyState = WebBrowserReadyState.Complete Then kid = True : Exit Do
             Loop
-            ' The body is read even after a timeout or a stop.
+            ' After a timeout or a stop the page may have no document yet, so its body is not read.
+            If Not kid Then Return False
             Dim BODY As String = UCase(.Document.Body.OuterText)
             If InStr(BODY, "ページを表示できません") Then
                 Return False
@@ -72,6 +73,7 @@ Module ログイン
                 End If
             Loop
 
+            If Not kid Then Return False
             Dim BODY As String = UCase(.Document.Body.OuterText)
             If InStr(BODY, "ページを表示できません") Then
                 Return False

@@ -21,6 +21,12 @@ Namespace SHDocVw
             End Get
         End Property
 
+        Public ReadOnly Property Busy As Boolean
+            Get
+                Return Browser.IsBusy
+            End Get
+        End Property
+
         ''' <summary>A new document for each navigation, as the WebBrowser's: a reference taken before a navigation keeps the page it was taken from.</summary>
         Public ReadOnly Property Document As MSHTML.HTMLDocument
 

@@ -16,6 +16,12 @@ Public Class WebBrowser
     Inherits Control
 
     Public ReadOnly Property ReadyState As WebBrowserReadyState
+    ''' <summary>True while a navigation is under way.</summary>
+    Public ReadOnly Property IsBusy As Boolean
+        Get
+            Return ReadyState <> WebBrowserReadyState.Complete
+        End Get
+    End Property
     ''' <summary>
     ''' A new document for each navigation, as IE makes: a reference taken before a navigation
     ''' keeps showing the page it was taken from.
