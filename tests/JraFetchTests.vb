@@ -41,6 +41,16 @@ Public Class JraFetchTests
         Assert.Equal("2", Trim(frm.DataGridView1.Item(20, 6).Value))
         Assert.Equal("4", Trim(frm.DataGridView1.Item(20, 18).Value))
         frm.Close()
+
+        ' A day page without race 12 still gives its twelve records.
+        Dim r12 As Site.Race = Site.Meetings(0).Races(11)
+        Site.Meetings(0).Races.Remove(r12)
+        Try
+            GET_PAY_JRA()
+        Finally
+            Site.Meetings(0).Races.Add(r12)
+        End Try
+        Assert.Equal(12, IO.File.ReadAllLines(App設定.OdzPath & "2019\中山20190105.pay2").Length)
     End Sub
 
     <Fact>

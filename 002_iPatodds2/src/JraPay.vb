@@ -773,10 +773,10 @@ Module JraPay
             ' Record key: venue, 2-digit meeting number, 2-digit day number, yyyyMMdd. "5回" and
             ' "3日" give "05" and "03".
             CSV_WORK3 = KenCode & Val(KaisaiNum).ToString("00") & Val(KaisaiJyo).ToString("00") & WORKDATE.ToString("yyyyMMdd")
-            ' Every race 1 to 12 must have had its specialRace heading, and so Initialize, before
-            ' this loop runs, because each race's arrays are indexed directly. Slot 0 and race 0
-            ' are never written.
+            ' A race that had no specialRace heading is initialized here, so it is written as an
+            ' empty record. Slot 0 and race 0 are never written.
             For i = 1 To 12
+                If Races(i).Tan Is Nothing Then Races(i).Initialize()
                 ' The race number is fitted to 2 columns and followed by "R".
                 CSV_WORK2 = CSV_WORK3 & " " & StrNumber(i.ToString, 2) & "R"
                 For n = 1 To 3                    '単勝
