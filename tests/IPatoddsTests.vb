@@ -51,6 +51,17 @@ Public Class IPatoddsTests
         frm.ToolStripComboBox8.SelectedIndex = 1
         Assert.Equal("×", frm.DataGridView1.Item(0, 0).Value)
         Assert.Equal("", frm.DataGridView1.Item(1, 0).Value)
+
+        ' A file without its last line break, the first meeting held today; then no file at a first start.
+        IO.File.WriteAllText(AppPath() & "JraDen2.txt", "01,01,東京,02回,08日," & Today.ToString("yyyy/MM/dd") & ",10:00,,日,,,,,,,,x" & vbCrLf &
+            "02,01,京都,02回,08日," & Today.AddDays(1).ToString("yyyy/MM/dd") & ",10:00,,月,,,,,,,,x")
+        KAISAI_FILE()
+        IO.File.Delete(AppPath() & "JraDen2.txt")
+        Assert.Equal(2, KsSum)
+        Assert.Equal(Today.ToString("yyyy/MM/dd"), KsDate)
+        KS = Nothing
+        KAISAI_FILE()
+        Assert.Equal(0, KsSum)
         frm.Close()
     End Sub
 

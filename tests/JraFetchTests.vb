@@ -90,6 +90,10 @@ Public Class JraFetchTests
         Assert.Equal({"全馬場", "中山０１日 01/05 (土)"}, frm.CheckedListBox2.Items.Cast(Of String))
         frm.ToolStripComboBox8.SelectedIndex = 1
         Assert.Equal("×", frm.DataGridView1.Item(10, 7).Value)
+        ' A reload keeps the venues checked.
+        frm.CheckedListBox2.SetItemChecked(1, True)
+        KAISAI_FILE()
+        Assert.True(frm.CheckedListBox2.GetItemChecked(1))
         frm.Close()
 
         ' Registered, a race's line gets its details and entries key, and its .den the runners.

@@ -84,13 +84,14 @@ Module 開催情報
             Next
         End With
 
-        sum = KsSum
+        ' The venues whose check states were saved; item 0 is "all venues".
+        sum = UBound(opts) - 1
+        ReDim KS(KsSum)
         If Exists(AppPath() & "JraDen2.txt") Then
-            ReDim KS(KsSum)
             GC.Collect()
             Dim objReader As New System.IO.StreamReader(AppPath() & "JraDen2.txt", System.Text.Encoding.Default)
             BK = objReader.ReadToEnd()
-            BTC = BK.Split(vbCrLf).Length
+            BTC = BK.Split(vbCrLf).Length - 1
             If BK.EndsWith(vbCrLf) Then
                 BTC = BTC - 1
             End If
@@ -132,6 +133,7 @@ Module 開催情報
                         ' The race number indexes the per-race arrays, which hold slots 0 to 12
                         ' only.
                         KS(K).Race(R) = strFeld(1).Trim
+                        KS(K).BabaNo = strFeld(0).Trim
                         KS(K).Baba = strFeld(2).Trim
                         KS(K).Kaiji = strFeld(3).Trim
                         KS(K).Nichi = strFeld(4).Trim
