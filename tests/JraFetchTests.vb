@@ -135,9 +135,26 @@ Public Class JraFetchTests
         ' is gated: either way no odds or result file is written, whatever the clock.
         Global.iPatodds2.My.MyProject.Forms.frmMain.Show()
         PadDock(5)
+        PadDock(1)
         Assert.True(IO.File.Exists(AppPath() & "JraDen2.txt"))
         Assert.Empty(IO.Directory.GetFiles(App設定.OdzPath & "2019").Where(Function(f) Not f.EndsWith(".den")))
         Global.iPatodds2.My.MyProject.Forms.frmMain.Close()
+        For Each f In {"JraDen2.txt", "Jraodz2.txt", "JraSei2.txt"}
+            IO.File.Delete(AppPath() & f)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PlaceModeFetchesEveryRacesWinPlaceOdds()
+        ' 複勝 (6), registered: each race's win/place page, and no other pool; out of hours nothing.
+        Dim frm = Global.iPatodds2.My.MyProject.Forms.frmMain
+        frm.Show()
+        PsCheck = True
+        PadDock(6)
+        PsCheck = False
+        Dim inHours As Boolean = frm.ToolStripStatusLabel5.Text <> "時間外。。。"
+        frm.Close()
+        Assert.Equal({inHours, False}, {IO.File.Exists(App設定.OdzPath & "2019\中山20190105R11.wak"), IO.File.Exists(App設定.OdzPath & "2019\中山20190105R11.uma")})
         For Each f In {"JraDen2.txt", "Jraodz2.txt", "JraSei2.txt"}
             IO.File.Delete(AppPath() & f)
         Next

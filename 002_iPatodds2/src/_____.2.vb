@@ -113,8 +113,8 @@ Module オッズ取得
         End Select
 
         ' In modes 5 to 7 any loaded marks are dropped, and the flags decide what is fetched
-        ' instead.
-        If AllOdz Or OdzOnly Or Fuku Then
+        ' instead. A mode that loads no marks gets an empty set.
+        If AllOdz Or OdzOnly Or Fuku Or Pdk Is Nothing Then
             Pdk = Nothing
             ReDim Pdk(KsSum)
             For i = 1 To KsSum : Pdk(i).Initialize() : Next
@@ -306,7 +306,7 @@ Module オッズ取得
 
                 For C = 1 To 12
 
-                    If KeyCheck(C) And Val(DayYYYYMMDD) > 19810313 AndAlso (Pdk(i).Odds(0, 0) = "○" Or OdzOnly Or AllOdz) Then
+                    If KeyCheck(C) And Val(DayYYYYMMDD) > 19810313 AndAlso (Pdk(i).Odds(0, 0) = "○" Or OdzOnly Or AllOdz Or Fuku) Then
                         Dim HTML As String = ""
                         Dim dt8 As String = DayYYYYMMDD & " " & KS(i).Start(C)
                         Dim SaveFile As String = OdzPath &
@@ -320,9 +320,9 @@ Module オッズ取得
                                 StrFont(Left(KS(i).Joken(C), 13), 26) &
                                 StrFont(Left(KS(i).Grade(C), 5), 10)
 
-                        ' Win/place runs only on its own ○ mark. OdzOnly and AllOdz do not force
-                        ' it, unlike the bet types in the k loop.
-                        If Pdk(i).Odds(C, 1) = "○" AndAlso KS(i).PostOdz(C, 1) <> "" Then
+                        ' Win/place runs on its own ○ mark or in the 複勝 mode (Fuku). OdzOnly and
+                        ' AllOdz do not force it, unlike the bet types in the k loop.
+                        If (Pdk(i).Odds(C, 1) = "○" Or Fuku) AndAlso KS(i).PostOdz(C, 1) <> "" Then
 
                             Dim Param As String
                             Param = "cname=" & KS(i).PostOdz(C, 1)
