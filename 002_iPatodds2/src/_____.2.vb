@@ -581,11 +581,10 @@ Module オッズ取得
 
             DoEvents()
 
-            ' This overwrites the DateDiff text above. The TimeSpan "mm" part holds only minutes 0
-            ' to 59. For 3725 seconds the line above gives "62 分 5 秒", and this one gives
-            ' "02分05秒".
+            ' This overwrites the DateDiff text above. The minutes count the whole hours too: for
+            ' 3725 seconds the line above gives "62 分 5 秒", and this one gives "62分05秒".
             Dim str As String = "取得時間 " &
-                         tspn.ToString("mm\分ss\秒")
+                         Int(tspn.TotalMinutes).ToString("00") & "分" & tspn.ToString("ss\秒")
 
             frmMain.ToolStripStatusLabel5.Text = str
 
