@@ -96,6 +96,16 @@ Public Class IPatoddsTests
             If PatType = 3 Then Assert.Contains("0 1 2  12.0", IO.File.ReadAllText(PatPath & "ZO-581.JRA"))
             Assert.False(IO.File.Exists(PatPath & "DE-582.JRA"))
         Next
+
+        ' The key-horse list of horse 3 pairs each other runner with it.
+        Dim viewer = Global.iPatodds2.My.MyProject.Forms.frmDen
+        viewer.Show()
+        オッズ読込.Wak = New pWak
+        オッズ読込.Wak.Pat_Odds(odz & "2024\東京20240526R01")
+        オッズ読込.Wak.Odds_Ninki()
+        Odds_Nagasi(3)
+        Assert.Equal({"( 03-01 )", "01-03"}, {viewer.DataGridView4.Item(1, 0).Value, viewer.DataGridView4.Item(2, 0).Value})
+        viewer.Close()
     End Sub
 
 End Class

@@ -274,12 +274,13 @@ Module オッズ人気
 
         For j = 0 To m - 1
           s2 = j + 1
-          If s1 <> s2 Then
+          ' Each row pairs its horse with the key horse only.
+          If s1 <> s2 And s2 = Axis Then
             n1 = intVal(Wak.RankTan(s1))
             n2 = intVal(Wak.RankTan(s2))
             .Item(0, i).Value = s1
-            .Item(1, i).Value = UmaNinki(n1, n2)
-            .Item(2, i).Value = Wak.RankTan(s1)
+            .Item(1, i).Value = UmaNinki(n2, n1)
+            .Item(2, i).Value = UmaStr2(s2, s1)
 
           End If
         Next
