@@ -56,9 +56,9 @@ Module App設定
         Dim strIni As String = AppPath() & SoftName & ".ini.config"
         If IO.File.Exists(strIni) Then
             Dim objser As New System.Xml.Serialization.XmlSerializer(GetType(SetConfing))
-            Dim fstr As New System.IO.FileStream(strIni, System.IO.FileMode.Open)
-            appSettings = CType(objser.Deserialize(fstr), SetConfing)
-            fstr.Close()
+            Using fstr As New System.IO.FileStream(strIni, System.IO.FileMode.Open)
+                appSettings = CType(objser.Deserialize(fstr), SetConfing)
+            End Using
             OdzSiki(0) = appSettings.sikiWak
             OdzSiki(1) = appSettings.sikiUma
             OdzSiki(2) = appSettings.sikiWide

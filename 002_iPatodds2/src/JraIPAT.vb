@@ -60,10 +60,9 @@ Module JraIPAT
 				strin = stm1.ReadLine
 				ods = strin.Split(",")
 				str1 = ""
-				' Rows whose sixth field does not parse as a date write nothing, so header or
-				' malformed lines are dropped. Such rows still need at least 19 comma-separated
-				' fields.
-				If Date.TryParse(ods(5), bang) Then
+				' Rows with fewer than 19 comma-separated fields, or whose sixth field does not parse
+				' as a date, write nothing, so blank, header or malformed lines are dropped.
+				If UBound(ods) >= 18 AndAlso Date.TryParse(ods(5), bang) Then
 					bang = Date.Parse(ods(5))
 					str1 = bang.ToString("yyyyMMdd") & StrMoji(ods(3), 4) & StrMoji(ods(2), 4) & StrMoji(ods(4), 4) & " " & StrMoji(ods(0), 2) & StrMoji(ods(1), 2) & " " & StrMoji(ods(7), 8) & StrFont(ods(12), 40) & StrFont(ods(13), 40) & StrFont(ods(14), 40) & StrFont(ods(15), 40) & StrFont(ods(16), 40) & StrFont(ods(17), 40) & StrFont(ods(18), 40) & Space(40)
 					stm2.WriteLine(str1)

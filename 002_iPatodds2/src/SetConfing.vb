@@ -135,10 +135,11 @@ Partial Public Class SetConfing
     ''' </summary>
     Public Shared Sub LoadFromXmlFile()
         Dim path As String = GetSettingPath()
-        Dim fs As New FileStream(path, FileMode.Open, FileAccess.Read)
         Dim xs As New XmlSerializer(GetType(SetConfing))
-        Dim obj = xs.Deserialize(fs)
-        fs.Close()
+        Dim obj As Object
+        Using fs As New FileStream(path, FileMode.Open, FileAccess.Read)
+            obj = xs.Deserialize(fs)
+        End Using
         Instance = DirectCast(obj, SetConfing)
     End Sub
     Public Shared Sub SaveToXmlFile()

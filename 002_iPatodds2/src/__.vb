@@ -27,6 +27,8 @@ Module 受渡
             Case Else
                 If Unit < LenB(IsTarget) Then '切る場合
                     StrFont = MidB(IsTarget, 1, Unit)
+                    ' A cut through a double-byte character gives a space for its half.
+                    If InStr(1, IsTarget, StrFont, CompareMethod.Binary) <> 1 Then StrFont = MidB(IsTarget, 1, Unit - 1) & " "
                 Else '不足しているスペースを追加する場合
                     StrFont = IsTarget & Space(Unit - LenB(IsTarget))
                 End If
@@ -44,6 +46,7 @@ Module 受渡
             Case Else
                 If Unit < LenB(IsTarget) Then '切る場合
                     StrMoji = MidB(IsTarget, 1, Unit)
+                    If InStr(1, IsTarget, StrMoji, CompareMethod.Binary) <> 1 Then StrMoji = " " & MidB(IsTarget, 1, Unit - 1)
                 Else '不足しているスペースを追加する場合
                     StrMoji = Space(Unit - LenB(IsTarget)) & IsTarget
                 End If
