@@ -19,12 +19,9 @@ Module App設定
 
         If System.IO.File.Exists(DatPath) Then
             Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(SetConfing))
-            Dim fs As New System.IO.FileStream(DatPath, System.IO.FileMode.Open)
-            Try
+            Using fs As New System.IO.FileStream(DatPath, System.IO.FileMode.Open)
                 appSettings = CType(serializer.Deserialize(fs), SetConfing)
-            Finally
-                fs.Close()
-            End Try
+            End Using
         End If
 
         OdzPath = chkPath(appSettings.dirJra)
