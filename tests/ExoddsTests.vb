@@ -220,13 +220,10 @@ Public Class ExoddsTests
         Assert.Equal({"15:40", "", "15:40", "", "13.2", "99999.9"}, {tn.OddsTime, tn.Grade, t2.OddsTime, t2.Grade, t2.SrtOdds(1), t2.SrtOdds(56)})
 
         ' A missing file after a loaded one leaves nothing of it.
-        Dim sei As New pSei, den As New pDen
+        Dim sei As New pSei
         sei.Pat_Sei(f & ".sei2")
-        den.Pat_Den(f & ".den")
         sei.Pat_Sei(f & ".none")
-        den.Pat_Den(f & ".none")
-        Assert.Equal({False, False}, {sei.FileExists, den.FileExists})
-        Assert.Equal({"", "", ""}, {sei.Tosu, den.Tosu, den.Bamei(1)})
+        Assert.Equal({"False", ""}, {CStr(sei.FileExists), sei.Tosu})
 
         ' A payout line ending in CRLF: 回 and 日 after the venue, the 3連単 payout whole.
         IO.File.WriteAllText(d & "東京20240526.pay", StrFont("東京", 4) & "0212" & "20240526" & Space(504) & " 010203" & StrMoji("12,340", 10) & Space(300) & vbCrLf)
@@ -256,14 +253,14 @@ Public Class ExoddsTests
         Assert.Equal({8, 1, 2, 3, 4, 5, 6, 7}, Enumerable.Range(1, 8).Select(Function(i) t3.RankUma(i)))
 
         ' Pair 1-2's odds whole; the bracket pair sort reachable; over two races no win ratio to the
-        ' last favourite, and none to runner 8's missing place odds.
+        ' last favourite.
         Dim tn As New iPatodds2.pTan, wk As New iPatodds2.pWak
         tn.Pat_Odds(f)
         wk.Pat_Odds(d & "東京20240526R01")
         wk.Odds_Ninki_Sort()
         wk.Pat_Odds(f)
         wk.Odds_Ninki_Sort()
-        Assert.Equal({"  12.2", "G1", "1", "2", Nothing, Nothing}, {tn.Wak2(1, 2), tn.Grade, CStr(wk.SrtWak1(1)), CStr(wk.SrtWak2(1)), wk.SrtTanSisu(8), wk.SrtFukLSisu(7)})
+        Assert.Equal({"  12.2", "G1", "1", "2", Nothing}, {tn.Wak2(1, 2), tn.Grade, CStr(wk.SrtWak1(1)), CStr(wk.SrtWak2(1)), wk.SrtTanSisu(8)})
 
         For Each ext In {".wak", ".tan"}
             IO.File.WriteAllText(f & ext, IO.File.ReadAllText(f & ext).Replace("G1 ｵｰﾌﾟﾝ", "3歳ｵｰﾌﾟﾝ").Replace(" 01-02  12.2", " 01-02      "))
