@@ -127,7 +127,6 @@ Module シート時系列
         Dim s As String
         Dim sheetname() As String
 
-        Dim A_wakjun As Integer
         Dim B_wakjun As Integer
         Dim C_wakjun As Integer
 
@@ -137,7 +136,6 @@ Module シート時系列
         Dim SeriesTime As String
 
 
-        A_wakjun = 0
         B_wakjun = 0
         C_wakjun = 0
 
@@ -338,14 +336,12 @@ Module シート時系列
                 If Wak.WakOdds Then
                     xlsWakSheet.Cells(3, j + 2) = " " & Wak.OddsTimeSeries
 
-                    A_wakjun = 0
                     For N = 1 To 36
                         DoEvents()
 
                         ' Blank pairs are skipped, and each pair's odds go to row N + 3, beside its
                         ' labels.
                         If Trim(Wak.zWak1(N)) <> "" Then
-                            A_wakjun = A_wakjun + 1
                             xlsWakSheet.Cells(N + 3, j + 2) = Wak.zOdds(N)
                             frmMain.ToolStripStatusLabel3.Text = "単複枠 " & StrMoji(N.ToString, 2) & " / " & "36"
                         End If
