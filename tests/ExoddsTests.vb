@@ -179,12 +179,18 @@ Public Class ExoddsTests
         Assert.Equal({"01", "02", "03", " 123.1", " 123.2", "08", "07", "06", "   876.2"}, Cells(b.Sheets(6), "A4", "B4", "C4", "D4", "E4").Concat(Cells(b.Sheets(7), "A339", "B339", "C339", "E339")))
     End Sub
 
-    ' Exodds2's readers on R11 (8 runners, G1) and R01 (9 runners) as WriteRace writes them.
-    <Fact>
-    Public Sub ExoddsReadersTakeTheChosenSnapshotAndAnswerForTheFileLoaded()
+    ' A folder holding R01 (9 runners) and R11 (8 runners, G1) as WriteRace writes them.
+    Private Shared Function TwoRaces() As String
         Dim d As String = TempDir()
         WriteRace(d, "東京20240526R01", 9)
         WriteRace(d, "東京20240526R11", 8)
+        Return d
+    End Function
+
+    ' Exodds2's readers on the two races.
+    <Fact>
+    Public Sub ExoddsReadersTakeTheChosenSnapshotAndAnswerForTheFileLoaded()
+        Dim d As String = TwoRaces()
         Dim f As String = d & "東京20240526R11"
         ' A manual time before 15:00 stops at the 15:00 snapshot; Grade after another getter is the race's.
         Dim t2 As New pTan2, t3 As New pTan3, um As New pUma, f3 As New pFuk3
@@ -235,9 +241,7 @@ Public Class ExoddsTests
     ' iPatodds2's readers, which add the extension themselves, on the same files.
     <Fact>
     Public Sub IPatoddsReadersTakeTheChosenSnapshotAndAnswerForTheFileLoaded()
-        Dim d As String = TempDir()
-        WriteRace(d, "東京20240526R01", 9)
-        WriteRace(d, "東京20240526R11", 8)
+        Dim d As String = TwoRaces()
         Dim f As String = d & "東京20240526R11"
         Dim t2 As New iPatodds2.pTan2, t3 As New iPatodds2.pTan3, um As New iPatodds2.pUma, f3 As New iPatodds2.pFuk3, wd As New iPatodds2.pWide
         t2.Pat_Time(f, "202405261400")
