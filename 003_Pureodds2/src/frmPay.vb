@@ -54,11 +54,11 @@ Public Class frmPay
         Me.Height = Val(appSettings.GetProfileString("frmPayHeight", ""))
 
         With Me
-            .NumericUpDown1.Minimum = CDec(2000)
+            .NumericUpDown1.Minimum = 2000
             ' Years run from 2000 to next year. Setting Value raises ValueChanged, so PAY_FILE can
             ' run here before ComboBox1 has a selection.
-            .NumericUpDown1.Maximum = CDec(Today.Year + 1)
-            .NumericUpDown1.Value = CDec(Today.Year)
+            .NumericUpDown1.Maximum = Today.Year + 1
+            .NumericUpDown1.Value = Today.Year
 
 
             ' Index 0 means all months and index n means month n. PAY_FILE builds its yyyymm
