@@ -166,20 +166,20 @@ Public Class frmPay
         strPYMD = strPYMD & ComboBox1.SelectedIndex.ToString("00")
         strFile = "*.pay2"
 
-        Dim targetDir As String
+        Dim fileName As String
         Dim filePath As String
 
         ' Item 0 is a heading only, and the ComboBox2 handler opens nothing for it.
         ComboBox2.Items.Add("払戻一覧")
 
         For Each filePath In System.IO.Directory.GetFiles(strPath, strFile)
-            targetDir = System.IO.Path.GetFileName(filePath)
+            fileName = System.IO.Path.GetFileName(filePath)
             If ComboBox1.SelectedIndex = 0 Then
-                ComboBox2.Items.Add(targetDir)
+                ComboBox2.Items.Add(fileName)
             Else
                 ' A month match needs yyyymm at characters 3 to 8 of the file name.
-                If strPYMD = Mid(targetDir, 3, 6) Then
-                    ComboBox2.Items.Add(targetDir)
+                If strPYMD = Mid(fileName, 3, 6) Then
+                    ComboBox2.Items.Add(fileName)
                 End If
             End If
         Next
