@@ -38,15 +38,15 @@ Public Class frmPay
           "３連複", "配当",
           "３連単", "配当",
             "返還", "返還"}
-        Dim top, left As Integer
+        Dim x, y As Integer
         Me.Text = "JRA 払戻"
 
         ' Val of a missing setting ("") is 0, so a first run opens at 0,0.
-        top = Val(appSettings.GetProfileString("frmPayTop", ""))
-        left = Val(appSettings.GetProfileString("frmPayLeft", ""))
-        Me.Location = New Point(top, left)
+        x = Val(appSettings.GetProfileString("frmPayTop", ""))
+        y = Val(appSettings.GetProfileString("frmPayLeft", ""))
+        Me.Location = New Point(x, y)
         ' If either saved coordinate is negative, both are reset so the window starts at 0,0.
-        If top < 0 Or left < 0 Then Me.Location = New Point(0, 0)
+        If x < 0 Or y < 0 Then Me.Location = New Point(0, 0)
 
         ' On a first run width and height become 0, and the Resize handler then raises them to 798
         ' x 496.
