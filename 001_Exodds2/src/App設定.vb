@@ -4,7 +4,7 @@ Module App設定
 
     Public SoftName As String = "Exodds2"
     Public SoftText As String = "Exodds2 for JRA"
-    Public SoftVersion As String = CStr(My.Application.Info.Version.Major) & "." & CStr(My.Application.Info.Version.Minor) & "." & CStr(My.Application.Info.Version.Revision)
+    Public SoftVersion As String = My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.Revision
     Public OdzPath As String
     Public xlsPath As String
 

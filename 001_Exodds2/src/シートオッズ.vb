@@ -152,7 +152,7 @@ Module シートオッズ
 
         ' The sheet is picked by an index equal to the race number, so the active workbook needs
         ' at least that many sheets. Race 12 writes to the twelfth sheet.
-        xlSheet = CType(xlApp.ActiveWorkbook.Sheets(RaceNo), Microsoft.Office.Interop.Excel.Worksheet)
+        xlSheet = xlApp.ActiveWorkbook.Sheets(RaceNo)
 
         With xlSheet
 
@@ -440,15 +440,15 @@ Module シートオッズ
                 .Cells(rw, i + 1) = i
 
                 .Cells(i + rw, 1) = i
-                xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                xlRange = .Cells(rw, i + 1) '色
                 xlRange.Interior.ColorIndex = Wakjun_Color(i)
-                xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                xlRange = .Cells(i + rw, 1) '色
                 xlRange.Interior.ColorIndex = Wakjun_Color(i)
                 ' In this grid only frames 2 and 4 get white text.
                 If i = 2 Or i = 4 Then
-                    xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(rw, i + 1) '色
                     xlRange.Font.ColorIndex = 2
-                    xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(i + rw, 1) '色
                     xlRange.Font.ColorIndex = 2
                 End If
 
@@ -479,14 +479,14 @@ Module シートオッズ
                     Wakjun = CInt(Wak.Wakjun(i))
                     .Cells(rw, i + 1) = i
                     .Cells(i + rw, 1) = i
-                    xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(rw, i + 1) '色
                     xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
-                    xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(i + rw, 1) '色
                     xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
                     If Wakjun = 2 Or Wakjun = 3 Or Wakjun = 4 Then
-                        xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(rw, i + 1) '色
                         xlRange.Font.ColorIndex = 2
-                        xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(i + rw, 1) '色
                         xlRange.Font.ColorIndex = 2
                     End If
                     For j = 1 To Tosu
@@ -522,14 +522,14 @@ Module シートオッズ
                     Wakjun = CInt(Wak.Wakjun(i))
                     .Cells(rw, i + 1) = i
                     .Cells(i + rw, 1) = i
-                    xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(rw, i + 1) '色
                     xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
-                    xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(i + rw, 1) '色
                     xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
                     If Wakjun = 2 Or Wakjun = 3 Or Wakjun = 4 Then
-                        xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(rw, i + 1) '色
                         xlRange.Font.ColorIndex = 2
-                        xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(i + rw, 1) '色
                         xlRange.Font.ColorIndex = 2
                     End If
                     For j = 1 To Tosu
@@ -557,14 +557,14 @@ Module シートオッズ
                     Wakjun = CInt(Wak.Wakjun(i))
                     .Cells(rw, i + 1) = i
                     .Cells(i + rw, 1) = i
-                    xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(rw, i + 1) '色
                     xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
-                    xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(i + rw, 1) '色
                     xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
                     If Wakjun = 2 Or Wakjun = 3 Or Wakjun = 4 Then
-                        xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(rw, i + 1) '色
                         xlRange.Font.ColorIndex = 2
-                        xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(i + rw, 1) '色
                         xlRange.Font.ColorIndex = 2
                     End If
                     For j = 1 To Tosu
@@ -596,14 +596,14 @@ Module シートオッズ
                     Wakjun = CInt(Wak.Wakjun(i))
                     .Cells(rw, i + 1) = i
                     .Cells(i + rw, 1) = i
-                    xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(rw, i + 1) '色
                     xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
-                    xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                    xlRange = .Cells(i + rw, 1) '色
                     xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
                     If Wakjun = 2 Or Wakjun = 3 Or Wakjun = 4 Then
-                        xlRange = CType(.Cells(rw, i + 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(rw, i + 1) '色
                         xlRange.Font.ColorIndex = 2
-                        xlRange = CType(.Cells(i + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(i + rw, 1) '色
                         xlRange.Font.ColorIndex = 2
                     End If
                     For j = 1 To Tosu
@@ -642,14 +642,14 @@ Module シートオッズ
                         Wakjun = CInt(Wak.Wakjun(j))
                         .Cells(rw, j + 1) = j
                         .Cells(j + rw, 1) = j
-                        xlRange = CType(.Cells(rw, j + 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(rw, j + 1) '色
                         xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
-                        xlRange = CType(.Cells(j + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(j + rw, 1) '色
                         xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
                         If Wakjun = 2 Or Wakjun = 3 Or Wakjun = 4 Then
-                            xlRange = CType(.Cells(rw, j + 1), Microsoft.Office.Interop.Excel.Range) '色
+                            xlRange = .Cells(rw, j + 1) '色
                             xlRange.Font.ColorIndex = 2
-                            xlRange = CType(.Cells(j + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                            xlRange = .Cells(j + rw, 1) '色
                             xlRange.Font.ColorIndex = 2
                         End If
                         For k = 1 To Tosu
@@ -689,14 +689,14 @@ Module シートオッズ
                         Wakjun = CInt(Wak.Wakjun(j))
                         .Cells(rw, j + 1) = j
                         .Cells(j + rw, 1) = j
-                        xlRange = CType(.Cells(rw, j + 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(rw, j + 1) '色
                         xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
-                        xlRange = CType(.Cells(j + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                        xlRange = .Cells(j + rw, 1) '色
                         xlRange.Interior.ColorIndex = Wakjun_Color(Wakjun)
                         If Wakjun = 2 Or Wakjun = 3 Or Wakjun = 4 Then
-                            xlRange = CType(.Cells(rw, j + 1), Microsoft.Office.Interop.Excel.Range) '色
+                            xlRange = .Cells(rw, j + 1) '色
                             xlRange.Font.ColorIndex = 2
-                            xlRange = CType(.Cells(j + rw, 1), Microsoft.Office.Interop.Excel.Range) '色
+                            xlRange = .Cells(j + rw, 1) '色
                             xlRange.Font.ColorIndex = 2
                         End If
                         For k = 1 To Tosu
