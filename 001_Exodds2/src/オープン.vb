@@ -12,13 +12,7 @@ Module オープン
             End
         End If
         DoEvents()
-        Dim F, Rest As Integer
-        Dim MainText As String
-
-
-        Dim HorseData As String
-        Dim Period() As String = {"馬連", "ワイド", "馬単", "３連複", "３連単"}       '通常とBook
-        Dim ToolTip1 As New ToolTip()
+        Dim F As Integer
 
         With frmMain
             .Text = SoftText

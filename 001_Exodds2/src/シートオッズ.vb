@@ -1,6 +1,5 @@
 Module シートオッズ
 
-    Dim Srt As Sort
     Dim Wak As pWak
     Dim Uma As pUma
     Dim Wide As pWide
@@ -130,9 +129,6 @@ Module シートオッズ
         Dim RowTitle As String
         Dim Tosu As Integer
         Dim Wakjun As Integer
-        Dim PyS As Integer
-        Dim PukL As Integer
-        Dim PukH As Integer
         Dim Pyou() As String
         Dim rw As Integer
 
@@ -142,9 +138,6 @@ Module シートオッズ
         i = 0
         j = 0
         k = 0
-        PyS = 0
-        PukL = 0
-        PukH = 0
 
         ' Tosu sets every row and column extent on the sheet, and CInt throws if the field is not
         ' numeric.

@@ -8,8 +8,6 @@ Imports Microsoft.Office.Interop
 ''' </summary>
 Module シート時系列
 
-    Dim Srt As Sort
-
     Dim Wak As pWak
     Dim Uma As pUma
     Dim Wide As pWide
@@ -17,8 +15,6 @@ Module シート時系列
     Dim Fuk3 As pFuk3
     Dim Tan3 As pTan3
     Dim Den As pDen
-    Dim Sei As pSei
-    Dim xlRange As Excel.Range
 
     ''' <summary>
     ''' Walks the list, opens each ticked race's workbook and odds files, fills the sheets, saves
@@ -48,7 +44,6 @@ Module シート時系列
                 Fuk3 = New pFuk3
                 Tan3 = New pTan3
                 Den = New pDen
-                Sei = New pSei
 
                 If .Item(i).Checked Then
                     ' Lets the form repaint and handle input between races.
@@ -92,7 +87,6 @@ Module シート時系列
                 End If
 
                 Den = Nothing
-                Sei = Nothing
                 Wak = Nothing
                 Uma = Nothing
                 Tan2 = Nothing
@@ -127,21 +121,17 @@ Module シート時系列
         Dim s As String
         Dim sheetname() As String
 
-        Dim B_wakjun As Integer
         Dim C_wakjun As Integer
 
 
         Dim Tosu As Integer
         Dim SeriesNo As Integer
-        Dim SeriesTime As String
 
 
-        B_wakjun = 0
         C_wakjun = 0
 
         Tosu = Wak.Tosu
 
-        SeriesTime = ""
 
 
         '=================================================
