@@ -65,29 +65,29 @@ Module App設定
     ''' Empty or "\" maps to the program folder. Any other path gets a trailing backslash, e.g.
     ''' "C:\Odds" becomes "C:\Odds\".
     ''' </summary>
-    Function chkPath(ByVal Yomi As String) As String
+    Function chkPath(ByVal Folder As String) As String
 
-        If Yomi = "\" Or Yomi = "" Then
+        If Folder = "\" Or Folder = "" Then
             Return 受渡.AppPath()
         Else
-            If Right(Yomi, 1) <> "\" Then
-                Return Yomi & "\"
+            If Right(Folder, 1) <> "\" Then
+                Return Folder & "\"
             Else
-                Return Yomi
+                Return Folder
             End If
         End If
 
     End Function
 
-    Private Function DirPath(ByVal Yomi As String, ByVal Entry As String) As String
+    Private Function DirPath(ByVal Folder As String, ByVal Entry As String) As String
 
-        DirPath = Yomi
+        DirPath = Folder
 
-        If Yomi = "\" Or Yomi = "" Then
+        If Folder = "\" Or Folder = "" Then
             DirPath = 受渡.AppPath() & Entry & "\"
         Else
-            If Right(Yomi, 1) <> "\" Then
-                DirPath = Yomi & "\"
+            If Right(Folder, 1) <> "\" Then
+                DirPath = Folder & "\"
             End If
         End If
 

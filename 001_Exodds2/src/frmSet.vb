@@ -36,14 +36,14 @@ Public Class frmSet
     ''' The chosen folder with a trailing backslash, or the current text when the browser is
     ''' cancelled.
     ''' </summary>
-    Private Function Folder_Select(ByVal Yomi As String, ByVal Setumei As String) As String
+    Private Function Folder_Select(ByVal Folder As String, ByVal Setumei As String) As String
         Dim fd As New System.Windows.Forms.FolderBrowserDialog
         fd.ShowNewFolderButton = True
         fd.Description = Setumei
-        If IO.Directory.Exists(Yomi) Then fd.SelectedPath = Yomi
-        If fd.ShowDialog() = DialogResult.OK Then Yomi = chkPath(fd.SelectedPath)
+        If IO.Directory.Exists(Folder) Then fd.SelectedPath = Folder
+        If fd.ShowDialog() = DialogResult.OK Then Folder = chkPath(fd.SelectedPath)
         fd.Dispose()
-        Return Yomi
+        Return Folder
     End Function
 
 End Class
