@@ -19,7 +19,7 @@ Module シートエクセル
     End Sub
 
     Public Sub GetExcel(ByVal subPath As String, ByVal xlsBook As String, ByVal Count As Integer)
-        Dim Flg As Boolean
+        Dim BookOpen As Boolean
 
         Dim xlBook As Excel.Workbook
 
@@ -29,11 +29,11 @@ Module シートエクセル
             xlApp = GetObject(, "Excel.Application")
             ' When Excel is already running, xlsFile holds only the book name and extension,
             ' because Workbook.Name carries no folder and must match it exactly.
-            xlsFile = xlsBook & Excel_Version()
+            xlsFile = xlsBook & Excel_Extension()
 
             For Each xlBook In xlApp.Workbooks
                 If xlBook.Name = xlsFile Then
-                    Flg = True
+                    BookOpen = True
                     xlBook.Activate()
                     Exit For
                 End If
@@ -49,11 +49,11 @@ Module シートエクセル
             End If
         End With
 
-        If Flg = False Then
+        If BookOpen = False Then
             System.IO.Directory.CreateDirectory(subPath)
             ' subPath is joined by plain concatenation, so it must end with a path separator. Here
             ' xlsFile is replaced by the full path used for both SaveAs and Open.
-            xlsFile = subPath & xlsBook & Excel_Version()
+            xlsFile = subPath & xlsBook & Excel_Extension()
             If System.IO.File.Exists(xlsFile) = False Then
                 xlApp.Workbooks.Add()
                 xlApp.ActiveWorkbook.SaveAs(xlsFile)
@@ -158,7 +158,7 @@ Module シートエクセル
         If System.Diagnostics.Process.GetProcessesByName("Excel").Length <> 0 Then
             xlAppTemp = GetObject(, "Excel.Application")
 
-            ' This uses the same version rule as Excel_Version, so the name matches the one given
+            ' This uses the same version rule as Excel_Extension, so the name matches the one given
             ' to the book in GetExcel.
             If xlAppTemp.Application.Version > 11 Then
                 xlsFile = xlsBook & ".xlsx"
@@ -176,7 +176,7 @@ Module シートエクセル
         End If
     End Sub
 
-    Public Function Excel_Version() As String
+    Public Function Excel_Extension() As String
         ' This needs xlApp to be set first by GetExcel.
         If xlApp.Application.Version > 11 Then
             Return ".xlsx"
@@ -352,7 +352,7 @@ Michi:
     ''' <summary>
     ''' The argument is ignored. This one and BorderOut act only on SelectCell.
     ''' </summary>
-    Public Sub BorderLight(ByVal dammy As Integer)
+    Public Sub BorderLight(ByVal dummy As Integer)
 
         With SelectCell
             .Borders(Excel.XlBordersIndex.xlEdgeTop).Weight = Excel.XlBorderWeight.xlHairline
@@ -362,7 +362,7 @@ Michi:
         End With
     End Sub
 
-    Public Sub BorderOut(ByVal dammy As Integer)
+    Public Sub BorderOut(ByVal dummy As Integer)
 
         With SelectCell
             .Borders(Excel.XlBordersIndex.xlEdgeLeft).Weight = Excel.XlBorderWeight.xlThin
