@@ -15,23 +15,23 @@ Module シートオッズ
 
         Dim starttime As Date = Now
 
-        Dim Fukusu As Integer
+        Dim Last As Integer
 
         'リストボックスの項目をコレクション
-        Dim bb = frmMain.ListView1.Items
+        Dim Items = frmMain.ListView1.Items
         ' An empty list returns before the progress bar or the status labels are touched.
-        If bb.Count = 0 Then
+        If Items.Count = 0 Then
             Exit Sub
         End If
-        frmMain.ToolStripProgressBar1.Maximum = bb.Count
+        frmMain.ToolStripProgressBar1.Maximum = Items.Count
         frmMain.ToolStripProgressBar1.Value = 0
 
-        With bb
+        With Items
 
-            ' Fukusu is the last index, and only items before it have a next item to compare with.
-            Fukusu = bb.Count - 1
+            ' Last is the last index, and only items before it have a next item to compare with.
+            Last = Items.Count - 1
 
-            For i As Integer = 0 To bb.Count - 1
+            For i As Integer = 0 To Items.Count - 1
 
                 ' The reader objects are recreated for every list item, checked or not, and
                 ' dropped again at the end of the loop body.
@@ -50,11 +50,11 @@ Module シートオッズ
 
                     ' This takes the first four of the last eight characters of the third column.
                     ' The result names the yearly folder for both the workbook and the odds files.
-                    Dim NenGa As String = Left(Right(.Item(i).SubItems(2).Text, 8), 4)
+                    Dim Nen As String = Left(Right(.Item(i).SubItems(2).Text, 8), 4)
 
-                    Call GetExcel(xlsPath & NenGa & "\", .Item(i).Text, 12)
+                    Call GetExcel(xlsPath & Nen & "\", .Item(i).Text, 12)
 
-                    Dim FilName As String = OdzPath & NenGa & "\" & .Item(i).SubItems(3).Text
+                    Dim FilName As String = OdzPath & Nen & "\" & .Item(i).SubItems(3).Text
 
                     Wak.Pat_Odds(FilName & ".wak")
                     Uma.Pat_Odds(FilName & ".uma")
@@ -83,7 +83,7 @@ Module シートオッズ
                     ' A save happens when the next list item, checked or not, has a different
                     ' FilName, so consecutive items sharing one are saved together, and after the
                     ' last item.
-                    If i = Fukusu OrElse FilName <> OdzPath & NenGa & "\" & .Item(i + 1).SubItems(3).Text Then
+                    If i = Last OrElse FilName <> OdzPath & Nen & "\" & .Item(i + 1).SubItems(3).Text Then
                         '保存
                         xlApp.ActiveWorkbook.Save()
                     End If

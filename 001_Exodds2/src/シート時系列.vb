@@ -22,8 +22,8 @@ Module シート時系列
     ''' </summary>
     Sub Excel_JRA_Odds_RTD()
         Dim i As Integer
-        Dim Path As String
-        Dim sCode As String
+        Dim FilName As String
+        Dim Nen As String
         Dim t1 As Date
 
         t1 = Now
@@ -52,17 +52,17 @@ Module シート時系列
                     ' Takes the first four of the last eight characters. A value ending in
                     ' 12345678 gives 1234, which names the subfolder for both the workbook and the
                     ' odds files.
-                    sCode = Left(Right(.Item(i).SubItems(2).Text, 8), 4)
+                    Nen = Left(Right(.Item(i).SubItems(2).Text, 8), 4)
 
-                    GetExcel(xlsPath & sCode & "\", .Item(i).SubItems(3).Text, 7)
-                    Path = OdzPath & sCode & "\" & .Item(i).SubItems(3).Text
-                    Wak.KS_OPEN(Path & ".wak")
-                    Uma.KS_OPEN(Path & ".uma")
-                    Wide.KS_OPEN(Path & ".wide")
-                    Tan2.KS_OPEN(Path & ".tan")
-                    Fuk3.KS_OPEN(Path & ".fuk3")
-                    Tan3.KS_OPEN(Path & ".tan3")
-                    Den.Pat_Den(Path & ".den")
+                    GetExcel(xlsPath & Nen & "\", .Item(i).SubItems(3).Text, 7)
+                    FilName = OdzPath & Nen & "\" & .Item(i).SubItems(3).Text
+                    Wak.KS_OPEN(FilName & ".wak")
+                    Uma.KS_OPEN(FilName & ".uma")
+                    Wide.KS_OPEN(FilName & ".wide")
+                    Tan2.KS_OPEN(FilName & ".tan")
+                    Fuk3.KS_OPEN(FilName & ".fuk3")
+                    Tan3.KS_OPEN(FilName & ".tan3")
+                    Den.Pat_Den(FilName & ".den")
 
                     ' Record 1 must be read first, because FileExists, Race, Tosu and the labels
                     ' used by Sheet_Odds come from it.
