@@ -168,7 +168,7 @@ Public Class pSei
     End Function
 
     Public Function Hondai() As String
-        Return CStr(受渡.MidB(DenText, 2, 30)).Trim
+        Return 受渡.MidB(DenText, 2, 30).Trim
     End Function
 
     ''' <summary>
@@ -176,15 +176,15 @@ Public Class pSei
     ''' raw 10 positions.
     ''' </summary>
     Public Function Sara() As String
-        Return StrConv(CStr(受渡.MidB(DenText, 32, 10)).Trim, VbStrConv.Wide)
+        Return StrConv(受渡.MidB(DenText, 32, 10).Trim, VbStrConv.Wide)
     End Function
 
     Public Function Kigo() As String
-        Return CStr(受渡.MidB(DenText, 42, 16)).Trim
+        Return 受渡.MidB(DenText, 42, 16).Trim
     End Function
 
     Public Function Joken() As String
-        Dim strJoken1 As String = CStr(Trim(受渡.MidB(DenText, 58, 10)))
+        Dim strJoken1 As String = Trim(受渡.MidB(DenText, 58, 10))
         Dim strJoken As String
 
         ' Only these three exact strings are shortened. Any other text, spacing included, comes
@@ -196,26 +196,26 @@ Public Class pSei
         ElseIf strJoken1 = "G3 ｵｰﾌﾟﾝ" Then
             strJoken = "G3"
         Else
-            strJoken = CStr(受渡.MidB(DenText, 58, 10)).Trim
+            strJoken = 受渡.MidB(DenText, 58, 10).Trim
         End If
 
         Return strJoken
     End Function
 
     Public Function Kyori() As String
-        Return CStr(受渡.MidB(DenText, 68, 4)).Trim
+        Return 受渡.MidB(DenText, 68, 4).Trim
     End Function
 
     Public Function Turf() As String
-        Return StrConv(CStr(受渡.MidB(DenText, 72, 10)).Trim, VbStrConv.Wide)
+        Return StrConv(受渡.MidB(DenText, 72, 10).Trim, VbStrConv.Wide)
     End Function
 
     Public Function Tenki() As String
-        Return CStr(受渡.MidB(DenText, 82, 8)).Trim
+        Return 受渡.MidB(DenText, 82, 8).Trim
     End Function
 
     Public Function Jotai() As String
-        Return CStr(受渡.MidB(DenText, 90, 12)).Trim
+        Return 受渡.MidB(DenText, 90, 12).Trim
     End Function
 
     ''' <summary>
@@ -284,7 +284,7 @@ Public Class pSei
         retText = ""
         retUma1 = 受渡.MidB(strWak, ((Index * 15) - 13), 2)
         If retUma1.Trim <> "" Then
-            retText = CStr(retUma1.Trim & "-" & CStr(受渡.MidB(strWak, ((Index * 15) - 11), 2)).Trim)          ' 開始の2つ目から15
+            retText = retUma1.Trim & "-" & 受渡.MidB(strWak, ((Index * 15) - 11), 2).Trim          ' 開始の2つ目から15
         End If
         Return retText
     End Function
@@ -297,7 +297,7 @@ Public Class pSei
         retText = ""
         retUma1 = 受渡.MidB(strUma, ((Index * 15) - 13), 2)
         If retUma1.Trim <> "" Then
-            retText = CStr(retUma1.Trim & "-" & CStr(受渡.MidB(strUma, ((Index * 15) - 11), 2)).Trim)          ' 開始の2つ目から15
+            retText = retUma1.Trim & "-" & 受渡.MidB(strUma, ((Index * 15) - 11), 2).Trim          ' 開始の2つ目から15
         End If
         Return retText
     End Function
@@ -314,7 +314,7 @@ Public Class pSei
         retText = ""
         retUma1 = 受渡.MidB(strUmaTan, ((Index * 15) - 13), 2)
         If retUma1.Trim <> "" Then
-            retText = CStr(retUma1 & "-" & CStr(受渡.MidB(strUmaTan, ((Index * 15) - 11), 2)))          ' 開始の2つ目から15
+            retText = retUma1 & "-" & 受渡.MidB(strUmaTan, ((Index * 15) - 11), 2)          ' 開始の2つ目から15
         End If
         Return retText
     End Function
@@ -330,7 +330,7 @@ Public Class pSei
         retText = ""
         retUma1 = 受渡.MidB(strWide, ((Index * 15) - 13), 2)
         If retUma1.Trim <> "" Then
-            retText = CStr(retUma1 & "-" & CStr(受渡.MidB(strWide, ((Index * 15) - 11), 2)))          ' 開始の2つ目から15
+            retText = retUma1 & "-" & 受渡.MidB(strWide, ((Index * 15) - 11), 2)          ' 開始の2つ目から15
         End If
         Return retText
     End Function
@@ -347,7 +347,7 @@ Public Class pSei
         retText = ""
         retUma1 = 受渡.MidB(strSanFuk, ((Index * 17) - 15), 2)
         If retUma1.Trim <> "" Then
-            retText = CStr(retUma1 & "-" & CStr(受渡.MidB(strSanFuk, ((Index * 17) - 13), 2)) & "-" & CStr(受渡.MidB(strSanFuk, ((Index * 17) - 11), 2)))          ' 開始の2つ目から15
+            retText = retUma1 & "-" & 受渡.MidB(strSanFuk, ((Index * 17) - 13), 2) & "-" & 受渡.MidB(strSanFuk, ((Index * 17) - 11), 2)          ' 開始の2つ目から15
         End If
         Return retText
     End Function
@@ -363,7 +363,7 @@ Public Class pSei
         retText = ""
         retUma1 = 受渡.MidB(strSanTan, ((Index * 17) - 15), 2)
         If retUma1.Trim <> "" Then
-            retText = CStr(retUma1 & "-" & CStr(受渡.MidB(strSanTan, ((Index * 17) - 13), 2)) & "-" & CStr(受渡.MidB(strSanTan, ((Index * 17) - 11), 2)))          ' 開始の2つ目から15
+            retText = retUma1 & "-" & 受渡.MidB(strSanTan, ((Index * 17) - 13), 2) & "-" & 受渡.MidB(strSanTan, ((Index * 17) - 11), 2)          ' 開始の2つ目から15
         End If
         Return retText
     End Function
@@ -378,7 +378,7 @@ Public Class pSei
         retText = ""
         retUma1 = 受渡.MidB(strUmaTan, ((Index * 15) - 13), 2)
         If retUma1.Trim <> "" Then
-            retText = CStr(retUma1 & ">" & CStr(受渡.MidB(strUmaTan, ((Index * 15) - 11), 2)))          ' 開始の2つ目から15
+            retText = retUma1 & ">" & 受渡.MidB(strUmaTan, ((Index * 15) - 11), 2)          ' 開始の2つ目から15
         End If
         Return retText
     End Function
@@ -387,7 +387,7 @@ Public Class pSei
         retText = ""
         retUma1 = 受渡.MidB(strSanTan, ((Index * 17) - 15), 2)
         If retUma1.Trim <> "" Then
-            retText = CStr(retUma1 & ">" & CStr(受渡.MidB(strSanTan, ((Index * 17) - 13), 2)) & ">" & CStr(受渡.MidB(strSanTan, ((Index * 17) - 11), 2)))          ' 開始の2つ目から15
+            retText = retUma1 & ">" & 受渡.MidB(strSanTan, ((Index * 17) - 13), 2) & ">" & 受渡.MidB(strSanTan, ((Index * 17) - 11), 2)          ' 開始の2つ目から15
         End If
         Return retText
     End Function

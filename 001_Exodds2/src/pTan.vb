@@ -31,7 +31,7 @@ Public Class pTan
             strData = sr.ReadToEnd()
             ' A file ending in CrLf leaves an empty last element, so the line before it is used
             ' instead. Only one step back is taken.
-            Dim strDataAll() As String = CType(Split(strData, Microsoft.VisualBasic.ControlChars.CrLf), String())
+            Dim strDataAll() As String = Split(strData, Microsoft.VisualBasic.ControlChars.CrLf)
             kz = strDataAll.GetUpperBound(0)
             strData = strDataAll(kz)
             If kz > 0 Then
@@ -65,7 +65,7 @@ Public Class pTan
                 ' non-blank line.
                 While sr.EndOfStream = False
                     Dim p() As String
-                    p = CType(Split(sr.ReadLine(), Microsoft.VisualBasic.ControlChars.CrLf), String())
+                    p = Split(sr.ReadLine(), Microsoft.VisualBasic.ControlChars.CrLf)
                     If p(0).Trim = "" Then Continue While
                     strData = p(0)
                     ' A string comparison of yyyymmddhhmm, so Manual must use the same 12-digit

@@ -529,7 +529,7 @@ Public Class pTan2
 		
 		' Val(...).ToString("00") pads to two digits, so "5" gives "05" and a non-numeric field
 		' gives "00". Date8 is written twice, followed by GetDate8.
-		PAT_Data = Date8() & Date8() & "00" & GetDate8() & "00" & 受渡.StrFont(Baba(), 4) & Year() & CStr(Val(Kaiji()).ToString("00")) & CStr(Val(Nichi()).ToString("00")) & CStr(Val(Race()).ToString("00")) & "0 " & GetOdds() & 受渡.StrFont(StrConv(Hondai(), vbWide), 28) & 受渡.StrFont(StrConv(Sara(), vbWide), 14) & 受渡.StrFont(StrConv(Joken() & Kigo(), vbWide), 50) & CStr(Val(Tosu()).ToString("00")) & UmaData & 受渡.StrNumber(関数.GetNumber(HyoUma()), 11) & "z"
+		PAT_Data = Date8() & Date8() & "00" & GetDate8() & "00" & 受渡.StrFont(Baba(), 4) & Year() & Val(Kaiji()).ToString("00") & Val(Nichi()).ToString("00") & Val(Race()).ToString("00") & "0 " & GetOdds() & 受渡.StrFont(StrConv(Hondai(), vbWide), 28) & 受渡.StrFont(StrConv(Sara(), vbWide), 14) & 受渡.StrFont(StrConv(Joken() & Kigo(), vbWide), 50) & Val(Tosu()).ToString("00") & UmaData & 受渡.StrNumber(関数.GetNumber(HyoUma()), 11) & "z"
 		
 		PAT_50_60 = PAT_Data
     End Function
