@@ -511,7 +511,6 @@ Public Class pWak
         Dim OddsSort(18, 5) As Double
         Dim pUma As Integer
         Dim SM1(3) As Double
-        Dim wkWak As String
 
         For i = 1 To t
             If Val(Tan(i)) = 0 Then
@@ -546,7 +545,6 @@ Public Class pWak
                 pUma = OddsSort(j, 4)
                 SM1(1) = 0
                 SM1(2) = 0
-                wkWak = ""
                 Select Case i
                     Case 1
                         Me.TanSort(pUma).Odds = OddsSort(j, 1).ToString
@@ -803,7 +801,6 @@ Public Class pWak
     ''' </summary>
     Public Function Wakjun(ByVal No1 As Integer) As Integer
         Dim MaxTurn As Integer
-        Dim Jyun As Integer
         Dim MaxBan As Integer
         MaxBan = 8
         If t <= MaxBan Then

@@ -417,7 +417,6 @@ Public Class pWak
 
         Dim uOdz As Double 'Odz
         Dim uFkl As Double 'FukL
-        Dim uWak As String 'Wak
 
 
         For i = 1 To t
@@ -464,7 +463,6 @@ Public Class pWak
                 uNo = uOz(j, 4)
                 uOdz = 0.0
                 uFkl = 0.0
-                uWak = ""
 
                 Select Case i
                     Case 1
