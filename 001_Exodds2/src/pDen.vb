@@ -105,9 +105,7 @@ Public Class pDen
     End Function
 
     Public Function DateLabel() As String
-        Dim ret As String
-        ret = Trim(Baba() & " " & Race() & "R " & Year() & "年 " & Kaiji() & "回 " & Nichi() & "日 (" & Month() & "月 " & Day() & "日)")
-        Return ret
+        Return Trim(Baba() & " " & Race() & "R " & Year() & "年 " & Kaiji() & "回 " & Nichi() & "日 (" & Month() & "月 " & Day() & "日)")
     End Function
 
     ''' <summary>
@@ -136,9 +134,7 @@ Public Class pDen
     End Function
 
     Public Function Joken() As String
-        Dim Ret As String
-        Ret = MidB(DenText, 58, 10).Trim
-        Return Ret
+        Return MidB(DenText, 58, 10).Trim
     End Function
 
     Public Function Kyori() As String
@@ -395,8 +391,7 @@ Public Class pDen
     ''' </summary>
     Public Function PAT_DENMA(ByVal UmaData As String) As String
         Dim DataYear, DataKaiji, DataNichi, DataRace, DataHasou, _
-            DataTurf, DataKyori, DataHodai, DataSara, DataJoken, DataKisu, _
-            Den As String
+            DataTurf, DataKyori, DataHodai, DataSara, DataJoken, DataKisu As String
 
         DataYear = Year()
         DataKaiji = Val(Kaiji()).ToString("00")
@@ -410,10 +405,9 @@ Public Class pDen
         DataJoken = StrFont(StrConv(Joken, vbWide), 14)
         DataKisu = Val(Tosu()).ToString("00")
 
-        Den = DataYear & DataKaiji & DataNichi & DataRace & DataHasou & _
+        Return DataYear & DataKaiji & DataNichi & DataRace & DataHasou & _
                 DataTurf & DataKyori & DataHodai & DataSara & DataJoken & DataKisu & _
                 UmaData & "z"
-        Return Den
     End Function
 
     ''' <summary>
@@ -422,8 +416,7 @@ Public Class pDen
     ''' </summary>
     Public Function PAT_BATAI(ByVal UmaData As String) As String
         Dim DataYear, DataKaiji, DataNichi, DataRace, DataHasou, _
-            DataKyori, DataHodai, DataSara, DataJoken, DataKisu, _
-            Den As String
+            DataKyori, DataHodai, DataSara, DataJoken, DataKisu As String
 
         DataYear = Year()
         DataKaiji = Val(Kaiji()).ToString("00")
@@ -436,9 +429,8 @@ Public Class pDen
         DataJoken = StrFont(StrConv(Joken, vbWide), 14)
         DataKisu = Val(Tosu()).ToString("00")
 
-        Den = DataYear & DataKaiji & DataNichi & DataRace & DataHasou & _
+        Return DataYear & DataKaiji & DataNichi & DataRace & DataHasou & _
                 DataKyori & DataHodai & DataSara & DataJoken & DataKisu & _
                 UmaData & "z"
-        Return Den
     End Function
 End Class

@@ -573,34 +573,29 @@ Public Class pFuk3
     ''' Valid only after Odds_Ninki. Index is a horse number and the result is its rank.
     ''' </summary>
     Public Function Rank(ByVal Index As Integer) As Integer
-        Dim RetInt As Integer = intVal(OdzNinki(Index))
-        Return RetInt
+        Return intVal(OdzNinki(Index))
     End Function
 
     ''' <summary>
     ''' Valid only after Odds_Ninki. Index is a rank and the result is the horse number.
     ''' </summary>
     Public Function RankUma(ByVal Index As Integer) As Integer
-        Dim RetInt As Integer = intVal(UmaNinki(Index))
-        Return RetInt
+        Return intVal(UmaNinki(Index))
     End Function
 
     ''' <summary>
     ''' Valid only after Odds_Ninki_Sort, for Index 1 to Count().
     ''' </summary>
     Public Function SrtOdds(ByVal Index As Integer) As String
-        Dim RetStr As String = Odz(Index).Odds
-        Return RetStr
+        Return Odz(Index).Odds
     End Function
 
     Public Function SrtUma1(ByVal Index As Integer) As Integer
-        Dim RetInt As Integer = Odz(Index).Uma1
-        Return RetInt
+        Return Odz(Index).Uma1
     End Function
 
     Public Function SrtUma2(ByVal Index As Integer) As Integer
-        Dim RetInt As Integer = Odz(Index).Uma2
-        Return RetInt
+        Return Odz(Index).Uma2
     End Function
 
     ''' <summary>
@@ -655,10 +650,9 @@ Public Class pFuk3
 #Region " ユーザー関数 "
 
     Public Function PAT_50_60(ByVal UmaData As String) As String
-        Dim PAT_R As String
         ' Fixed-width export. The widths given to StrFont and StrNumber are part of the layout,
         ' and changing one shifts every later field. The line ends with "z".
-        PAT_R = Date8() _
+        Return Date8() _
                 & Date8() _
                 & "00" _
                 & GetDate8() _
@@ -677,7 +671,6 @@ Public Class pFuk3
                 & UmaData _
                 & StrNumber(関数.GetNumber(HyoUma), 11) _
                 & "z"
-        Return PAT_R
     End Function
 
 #End Region

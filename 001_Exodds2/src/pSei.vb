@@ -226,9 +226,7 @@ Public Class pSei
     End Function
 
     Public Function Kakutei() As String
-        Dim DentextK As String
-        DentextK = 受渡.MidB(DenText, 107, 1)
-        Return DentextK
+        Return 受渡.MidB(DenText, 107, 1)
     End Function
 
     ''' <summary>

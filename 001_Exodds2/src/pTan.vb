@@ -160,7 +160,6 @@ Public Class pTan
     End Function
 
     Public Function Joken() As String
-        Dim Str As String
         Dim Mj As String
         Mj = Trim(受渡.MidB(strData, 82, 10))
         ' Trimmed text must match exactly. Any other condition text comes from positions 82-91.
@@ -171,8 +170,7 @@ Public Class pTan
         ElseIf Mj = "G3 ｵｰﾌﾟﾝ" Then
             Joken = "G3"
         Else
-            Str = 受渡.MidB(strData, 82, 10).Trim
-            Joken = Str
+            Joken = 受渡.MidB(strData, 82, 10).Trim
         End If
     End Function
 

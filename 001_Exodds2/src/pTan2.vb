@@ -229,10 +229,7 @@ Public Class pTan2
         Kigo = 受渡.MidB(DenText, 42, 16).Trim
 	End Function
 	Public Function Joken() As String
-		Dim JokenData As String
-        JokenData = Trim(受渡.MidB(DenText, 58, 10))
-
-		Select Case JokenData
+		Select Case Trim(受渡.MidB(DenText, 58, 10))
 			Case "G1"
 				Joken = "G1"
 			Case "G2"
@@ -334,10 +331,7 @@ Public Class pTan2
     Public Function OddsTime() As String
         retText = ""
 
-        Dim Kakutei As String
-        Kakutei = Me.Kakutei()
-
-        If Kakutei = "1" Then
+        If Kakutei() = "1" Then
             retText = "確定"
         Else
             If OdzFile Then
@@ -525,13 +519,9 @@ Public Class pTan2
 		Date8_PAT = OdzDate
 	End Function
 	Public Function PAT_50_60(ByVal UmaData As String) As String
-		Dim PAT_Data As String
-		
 		' Val(...).ToString("00") pads to two digits, so "5" gives "05" and a non-numeric field
 		' gives "00". Date8 is written twice, followed by GetDate8.
-		PAT_Data = Date8() & Date8() & "00" & GetDate8() & "00" & 受渡.StrFont(Baba(), 4) & Year() & Val(Kaiji()).ToString("00") & Val(Nichi()).ToString("00") & Val(Race()).ToString("00") & "0 " & GetOdds() & 受渡.StrFont(StrConv(Hondai(), vbWide), 28) & 受渡.StrFont(StrConv(Sara(), vbWide), 14) & 受渡.StrFont(StrConv(Joken() & Kigo(), vbWide), 50) & Val(Tosu()).ToString("00") & UmaData & 受渡.StrNumber(関数.GetNumber(HyoUma()), 11) & "z"
-		
-		PAT_50_60 = PAT_Data
+		PAT_50_60 = Date8() & Date8() & "00" & GetDate8() & "00" & 受渡.StrFont(Baba(), 4) & Year() & Val(Kaiji()).ToString("00") & Val(Nichi()).ToString("00") & Val(Race()).ToString("00") & "0 " & GetOdds() & 受渡.StrFont(StrConv(Hondai(), vbWide), 28) & 受渡.StrFont(StrConv(Sara(), vbWide), 14) & 受渡.StrFont(StrConv(Joken() & Kigo(), vbWide), 50) & Val(Tosu()).ToString("00") & UmaData & 受渡.StrNumber(関数.GetNumber(HyoUma()), 11) & "z"
     End Function
     Public Sub Odds_Rtd(ByVal Yomi As String)
     End Sub

@@ -245,9 +245,8 @@ Public Class pUma
 
   Public Function Joken() As String
     ' The three graded open labels become "G1" to "G3". Anything else is returned trimmed.
-    Dim jtmp As String = Trim(MidB(DenText, 58, 10))
     Dim rtmp As String
-    Select Case jtmp
+    Select Case Trim(MidB(DenText, 58, 10))
       Case "G1 ｵｰﾌﾟﾝ"
         rtmp = "G1"
       Case "G2 ｵｰﾌﾟﾝ"
@@ -500,30 +499,25 @@ Public Class pUma
   ''' Valid only after Odds_Ninki has filled OdzNinki for the current record.
   ''' </summary>
   Public Function Rank(Index As Integer) As Integer
-    Dim rtmp As Integer = intVal(OdzNinki(Index))
-    Return rtmp
+    Return intVal(OdzNinki(Index))
   End Function
 
   Public Function RankUma(Index As Integer) As Integer
-    Dim rtmp As Integer = intVal(UmaNinki(Index))
-    Return rtmp
+    Return intVal(UmaNinki(Index))
   End Function
   ''' <summary>
   ''' Valid only after Odds_Ninki_Sort has filled Odz.
   ''' </summary>
   Public Function SrtOdds(Index As Integer) As String
-    Dim rtmp As String = Odz(Index).Odds
-    Return rtmp
+    Return Odz(Index).Odds
   End Function
 
   Public Function SrtUma1(Index As Integer) As Integer
-    Dim rtmp As Integer = Odz(Index).Uma1
-    Return rtmp
+    Return Odz(Index).Uma1
   End Function
 
   Public Function SrtUma2(Index As Integer) As Integer
-    Dim rtmp As Integer = Odz(Index).Uma2
-    Return rtmp
+    Return Odz(Index).Uma2
   End Function
 
   ''' <summary>
