@@ -118,10 +118,8 @@ Public Class pDen
 
     '場所、ラベル用
     Public Function DateLabel() As String
-        Dim s As String
-        s = Baba() & " " & Race() & "R " & Year() & "年 " & Kaiji() & "回 " & _
-            Nichi() & "日 (" & Month() & "月 " & Day() & "日)"
-        DateLabel = Trim(s)
+        DateLabel = Trim(Baba() & " " & Race() & "R " & Year() & "年 " & Kaiji() & "回 " & _
+            Nichi() & "日 (" & Month() & "月 " & Day() & "日)")
     End Function
 
     '単勝式のラベル
@@ -137,9 +135,7 @@ Public Class pDen
 
     '本題
     Public Function Hondai() As String
-        Dim ss As String
-        ss = MidB(strData, 26, 30)
-        Hondai = ss.Trim
+        Hondai = MidB(strData, 26, 30).Trim
     End Function
 
     Public Function Sara() As String
@@ -408,7 +404,6 @@ Public Class pDen
     ''' record ends with UmaData followed by "z".
     ''' </summary>
     Function PAT_DENMA(ByVal UmaData As String) As String
-        Dim retValue As String
         '1   TEXT[2]   年   1   "2014"
         '2   TEXT[2]   回次   3   "02"
         '3   TEXT[2]   日次   5   "03"
@@ -421,24 +416,18 @@ Public Class pDen
         '10   TEXT[14]   条件   49   "サラ系3歳"
         '11   TEXT[2]   頭数   63   "03"
 
-        retValue = Year() & Val(Kaiji).ToString("00") & Val(Nichi).ToString("00") & Val(Race).ToString("00") & Hasou() &
+        PAT_DENMA = Year() & Val(Kaiji).ToString("00") & Val(Nichi).ToString("00") & Val(Race).ToString("00") & Hasou() &
                    StrFont(StrConv(Turf, vbWide, 0), 4) & Val(Kyori).ToString("0000") &
                    StrFont(StrConv(Hondai, vbWide, 0), 28) & StrFont(StrConv(Sara, vbWide, 0), 14) & StrFont(StrConv(Joken, vbWide, 0), 14) & Val(Tosu).ToString("00") & UmaData & "z"
-
-        PAT_DENMA = retValue
     End Function
 
     ''' <summary>
     ''' Same layout as PAT_DENMA, but without the track field.
     ''' </summary>
     Function PAT_BATAI(ByVal UmaData As String) As String
-        Dim retValue As String
-
-        retValue = Year() & Val(Kaiji).ToString("00") & Val(Nichi).ToString("00") & Val(Race).ToString("00") & Hasou() &
+        PAT_BATAI = Year() & Val(Kaiji).ToString("00") & Val(Nichi).ToString("00") & Val(Race).ToString("00") & Hasou() &
                    Val(Kyori).ToString("0000") &
                    StrFont(StrConv(Hondai, vbWide, 0), 28) & StrFont(StrConv(Sara, vbWide, 0), 14) & StrFont(StrConv(Joken, vbWide, 0), 14) & Val(Tosu).ToString("00") & UmaData & "z"
-
-        PAT_BATAI = retValue
     End Function
 
 End Class

@@ -410,11 +410,7 @@ Public Class pFuk3
     Public Function Grade() As String
         retText = ""
 
-        Dim strTmp As String
-
-        strTmp = Joken()
-
-        Select Case strTmp
+        Select Case Joken()
             Case "G1"
                 retText = "G1"
             Case "G2"

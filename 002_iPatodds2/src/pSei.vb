@@ -176,9 +176,7 @@ Public Class pSei
     End Function
 
     Public Function Kakutei() As String
-        Dim Ret As String
-        Ret = MidB(DenText, 107, 1)
-        Kakutei = Ret
+        Kakutei = MidB(DenText, 107, 1)
     End Function
 
     ''' <summary>

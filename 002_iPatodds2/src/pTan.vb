@@ -52,7 +52,7 @@ Public Class pTan
     End Sub
     Public Sub Pat_Time(ByVal Yomi As String, Manual As String)
 
-        Dim wkDate, wkOdds As String
+        Dim wkOdds As String
 
         ' An empty Manual means no time was chosen, so the latest snapshot is loaded instead.
         If (Manual = "") Then Pat_Odds(Yomi) : Exit Sub
@@ -72,8 +72,7 @@ Public Class pTan
                 wkOdds = sr.ReadLine()
                 If wkOdds.Trim <> "" Then
                     strData = wkOdds
-                    wkDate = Year() & Month() & Day() & GetOdds()
-                    If wkDate > Manual Then
+                    If Year() & Month() & Day() & GetOdds() > Manual Then
                         Exit Do
                     End If
                 End If

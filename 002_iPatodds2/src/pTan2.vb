@@ -374,27 +374,22 @@ Public Class pTan2
     ''' Meaningful only after Odds_Ninki, with Index in 1..t.
     ''' </summary>
     Public Function Rank(ByVal Index As Integer) As Integer
-        Dim z As Integer = 受渡.intVal(OdzNinki(Index))
-        Return z
+        Return 受渡.intVal(OdzNinki(Index))
     End Function
     Public Function RankUma(ByVal Index As Integer) As Integer
-        Dim z As Integer = 受渡.intVal(UmaNinki(Index))
-        Return z
+        Return 受渡.intVal(UmaNinki(Index))
     End Function
     ''' <summary>
     ''' Meaningful only after Odds_Ninki_Sort, with Index in 1..t*(t-1).
     ''' </summary>
     Public Function SrtOdds(ByVal Index As Integer) As String
-        Dim z As String = Odz(Index).Odds
-        Return z
+        Return Odz(Index).Odds
     End Function
     Public Function SrtUma1(ByVal Index As Integer) As Integer
-        Dim z As Integer = Odz(Index).Uma1
-        Return z
+        Return Odz(Index).Uma1
     End Function
     Public Function SrtUma2(ByVal Index As Integer) As Integer
-        Dim z As Integer = Odz(Index).Uma2
-        Return z
+        Return Odz(Index).Uma2
     End Function
     ''' <summary>
     ''' Maps an ordered horse pair to its 1-based record number, with t-1 records per first horse.
@@ -423,12 +418,10 @@ Public Class pTan2
         Return OdzDate
     End Function
     Public Function PAT_50_60(ByVal UmaData As String) As String
-        Dim z As String
-
         ' Fixed-width export record. Date8 is written twice, meeting, day and race numbers are
         ' zero-padded to two digits, text fields are widened and padded to fixed widths, and the
         ' record ends with "z".
-        z = Date8() & Date8() & "00" & GetDate8() _
+        Return Date8() & Date8() & "00" & GetDate8() _
             & "00" & 受渡.StrFont(Baba, 4) & Year _
             & (Val(Kaiji())).ToString("00") _
             & (Val(Nichi())).ToString("00") _
@@ -438,6 +431,5 @@ Public Class pTan2
             & 受渡.StrFont(StrConv(Joken & Kigo, vbWide), 50) _
             & (Val(Tosu())).ToString("00") & UmaData _
             & 受渡.StrNumber(関数.GetNumber(HyoUma), 11) & "z"
-        Return z
     End Function
 End Class

@@ -275,10 +275,8 @@ Public Class pTan3
     End Function
 
     Public Function OddsTime() As String
-        Dim Status As String
         retText = ""
-        Status = Kakutei()
-        If Status = "1" Then
+        If Kakutei() = "1" Then
             retText = "確定"
         ElseIf OdzFile = True Then
             retText = Hour() & ":" & Minute()
@@ -436,28 +434,23 @@ Public Class pTan3
     End Function
 
     Public Function Rank(ByVal Index As Integer) As Integer
-        Dim ret As Integer = intVal(OdzNinki(Index))
-        Return ret
+        Return intVal(OdzNinki(Index))
     End Function
 
     Public Function RankUma(ByVal Index As Integer) As Integer
-        Dim ret As Integer = intVal(UmaNinki(Index))
-        Return ret
+        Return intVal(UmaNinki(Index))
     End Function
 
     Public Function SrtOdds(ByVal Index As Integer) As String
-        Dim ret As String = Odz(Index).Odds
-        Return ret
+        Return Odz(Index).Odds
     End Function
 
     Public Function SrtUma1(ByVal Index As Integer) As Integer
-        Dim ret As Integer = Odz(Index).Uma1
-        Return ret
+        Return Odz(Index).Uma1
     End Function
 
     Public Function SrtUma2(ByVal Index As Integer) As Integer
-        Dim ret As Integer = Odz(Index).Uma2
-        Return ret
+        Return Odz(Index).Uma2
     End Function
 
     ''' <summary>

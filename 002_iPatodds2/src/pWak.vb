@@ -298,8 +298,7 @@ Public Class pWak
 
     Public Function OddsTime() As String
         retText = ""
-        Dim Ft As String = Kakutei()
-        If Ft = "1" Then
+        If Kakutei() = "1" Then
             retText = "確定"
         ElseIf OdzFile Then
             retText = Hour() & ":" & Minute()

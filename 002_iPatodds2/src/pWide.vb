@@ -297,8 +297,7 @@ Public Class pWide
     End Function
     Function OddsTime() As String
         retText = ""
-        Dim washi As String = Kakutei()
-        If washi = "1" Then
+        If Kakutei() = "1" Then
             retText = "確定"
         ElseIf OdzFile = True Then
             retText = Hour() & ":" & Minute()
@@ -455,27 +454,22 @@ Public Class pWide
     ''' OdzNinki exists only after Odds_Ninki has run for a file that was found.
     ''' </summary>
     Function Rank(ByVal Index As Integer) As Integer
-        Dim intTemp As Integer = intVal(OdzNinki(Index))
-        Return intTemp
+        Return intVal(OdzNinki(Index))
     End Function
     Function RankUma(ByVal Index As Integer) As Integer
-        Dim temp As Integer = intVal(UmaNinki(Index))
-        Return temp
+        Return intVal(UmaNinki(Index))
     End Function
     ''' <summary>
     ''' These accessors hold sorted data only after Odds_Ninki_Sort has run.
     ''' </summary>
     Function SrtOdds(ByVal Index As Integer) As String
-        Dim temp As String = Odz(Index).Odds
-        Return temp
+        Return Odz(Index).Odds
     End Function
     Function SrtUma1(ByVal Index As Integer) As Integer
-        Dim temp As Integer = Odz(Index).Uma1
-        Return temp
+        Return Odz(Index).Uma1
     End Function
     Function SrtUma2(ByVal Index As Integer) As Integer
-        Dim temp As Integer = Odz(Index).Uma2
-        Return temp
+        Return Odz(Index).Uma2
     End Function
     ''' <summary>
     ''' Maps an unordered horse pair to its 1-based record number in OdzText, with pairs listed as
