@@ -32,9 +32,9 @@ Public Class pDen
         If System.IO.File.Exists(Yomi) Then
             Dim sr As New System.IO.StreamReader(Yomi, System.Text.Encoding.Default)
             strData = sr.ReadToEnd()
-            Dim OddsSure() As String = Split(strData, vbCrLf)
-            kz = OddsSure.GetLowerBound(0)
-            strData = OddsSure(kz)
+            Dim strR() As String = Split(strData, vbCrLf)
+            kz = strR.GetLowerBound(0)
+            strData = strR(kz)
             sr.Close()
 
             DenFile = True
@@ -391,7 +391,7 @@ Public Class pDen
     ''' </summary>
     Public Function PAT_DENMA(ByVal UmaData As String) As String
         Dim DataYear, DataKaiji, DataNichi, DataRace, DataHasou, _
-            DataTurf, DataKyori, DataHodai, DataSara, DataJoken, DataKisu As String
+            DataTurf, DataKyori, DataHondai, DataSara, DataJoken, DataKisu As String
 
         DataYear = Year()
         DataKaiji = Val(Kaiji()).ToString("00")
@@ -400,13 +400,13 @@ Public Class pDen
         DataHasou = Hasou()
         DataTurf = StrFont(StrConv(Turf, vbWide), 4)
         DataKyori = Val(Kyori()).ToString("0000")
-        DataHodai = StrFont(StrConv(Hondai, vbWide), 28)
+        DataHondai = StrFont(StrConv(Hondai, vbWide), 28)
         DataSara = StrFont(StrConv(Sara, vbWide), 14)
         DataJoken = StrFont(StrConv(Joken, vbWide), 14)
         DataKisu = Val(Tosu()).ToString("00")
 
         Return DataYear & DataKaiji & DataNichi & DataRace & DataHasou & _
-                DataTurf & DataKyori & DataHodai & DataSara & DataJoken & DataKisu & _
+                DataTurf & DataKyori & DataHondai & DataSara & DataJoken & DataKisu & _
                 UmaData & "z"
     End Function
 
@@ -416,7 +416,7 @@ Public Class pDen
     ''' </summary>
     Public Function PAT_BATAI(ByVal UmaData As String) As String
         Dim DataYear, DataKaiji, DataNichi, DataRace, DataHasou, _
-            DataKyori, DataHodai, DataSara, DataJoken, DataKisu As String
+            DataKyori, DataHondai, DataSara, DataJoken, DataKisu As String
 
         DataYear = Year()
         DataKaiji = Val(Kaiji()).ToString("00")
@@ -424,13 +424,13 @@ Public Class pDen
         DataRace = Val(Race()).ToString("00")
         DataHasou = Hasou()
         DataKyori = Val(Kyori()).ToString("0000")
-        DataHodai = StrFont(StrConv(Hondai, vbWide), 28)
+        DataHondai = StrFont(StrConv(Hondai, vbWide), 28)
         DataSara = StrFont(StrConv(Sara, vbWide), 14)
         DataJoken = StrFont(StrConv(Joken, vbWide), 14)
         DataKisu = Val(Tosu()).ToString("00")
 
         Return DataYear & DataKaiji & DataNichi & DataRace & DataHasou & _
-                DataKyori & DataHodai & DataSara & DataJoken & DataKisu & _
+                DataKyori & DataHondai & DataSara & DataJoken & DataKisu & _
                 UmaData & "z"
     End Function
 End Class

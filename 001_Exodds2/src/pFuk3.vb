@@ -129,16 +129,16 @@ Public Class pFuk3
         DenDate = ""
         DenText = ""
         OdzText = ""
-        Dim Time As String
+        Dim line As String
         OdzDate = Mid(Yomi, 3, 8)
         If IO.File.Exists(Yomi) Then
             Dim Reader As IO.StreamReader = New IO.StreamReader(Yomi, System.Text.Encoding.Default)
             Do Until Reader.EndOfStream
-                Time = Reader.ReadLine
+                line = Reader.ReadLine
                 ' Blank lines are skipped so a trailing line break does not replace the last
                 ' record kept.
-                If Not Time.Trim = "" Then
-                    strData = Time
+                If Not line.Trim = "" Then
+                    strData = line
                     DenDate = MidB(strData, 13, 12)
                     If (Year() & Month() & Day() & GetOdds()) > Manual Then
                         Exit Do

@@ -133,8 +133,8 @@ Public Class pTan3
             DenText = objA.ReadToEnd()
             ' The string argument becomes a single Char here, so only CR separates the parts. The
             ' count drops by one when the text ends with CRLF.
-            Dim zzz() As String = DenText.Split(vbCrLf)
-            kz = zzz.Length
+            Dim lines() As String = DenText.Split(vbCrLf)
+            kz = lines.Length
             If DenText.EndsWith(vbCrLf) Then kz -= 1
             ' strOdds is 1-based and slot 0 stays Nothing, so KS_READ expects 1..Count().
             ReDim Preserve strOdds(kz)
@@ -363,8 +363,8 @@ Public Class pTan3
     End Function
     ' **************************************************
     Public Sub Odds_Ninki(ByVal Axis As Integer)
-        Dim ttt, Total As Double
-        Dim sss As Double
+        Dim OddsTerm, Total As Double
+        Dim OddsVal As Double
         ' Without loaded odds, OdzNinki and UmaNinki keep their earlier contents, so Rank and
         ' RankUma need a previous successful call.
         If OdzFile = False Then : Exit Sub : End If
@@ -376,15 +376,15 @@ Public Class pTan3
             For j = 1 To t
                 ' The Axis horse gets no terms, so its total stays 0.
                 If Axis <> i And Axis <> j And i <> j Then
-                    sss = Val(Odds(Axis, i, j))
-                    If sss = 0 Then
+                    OddsVal = Val(Odds(Axis, i, j))
+                    If OddsVal = 0 Then
                         ' A missing odds value counts as 99999.9, so that horse's sum comes out
                         ' high.
-                        ttt = 99999.9
+                        OddsTerm = 99999.9
                     Else
-                        ttt = sss
+                        OddsTerm = OddsVal
                     End If
-                    Total = Total + ttt
+                    Total = Total + OddsTerm
 
                     If Odds(i, j, k).Trim <> "" Then
                     End If
@@ -420,8 +420,8 @@ Public Class pTan3
         ReDim Odz(kz)
         For i = 1 To kz
             ' Combinations whose odds are zero or non-numeric get 99999.9, so they sort last.
-            Dim sss As Double = Val(zOdds(i))
-            If sss = 0 Then
+            Dim OddsVal As Double = Val(zOdds(i))
+            If OddsVal = 0 Then
                 SrtOdz(i, 1) = "99999.9"
             Else
                 SrtOdz(i, 1) = Val(zOdds(i)).ToString()
