@@ -685,21 +685,21 @@ Public Class pFuk3
     ''' </summary>
     Private Function Yods(ByVal No1 As Integer, ByVal No2 As Integer, ByVal No3 As Integer) As Integer
 
-        Dim JenStr As String
+        Dim RenStr As String
         Dim pUma1 As Integer
         Dim pUma2 As Integer
         Dim pTmp As Integer
         Dim hTmp As Integer
         Dim pyods As Integer
 
-        JenStr = RenStr3(No1, No2, No3)
+        RenStr = RenStr3(No1, No2, No3)
 
-        If Len(JenStr) <> 6 Then Yods = 0
+        If Len(RenStr) <> 6 Then Yods = 0
         ' The first two digits must be the smallest horse. The last two pairs may come in either
         ' order because the two branches swap their roles.
-        pUma1 = Left(JenStr, 2)
-        pTmp = Mid(JenStr, 3, 2) - pUma1    'A1
-        pUma2 = Right(JenStr, 2) - pUma1     'A2
+        pUma1 = Left(RenStr, 2)
+        pTmp = Mid(RenStr, 3, 2) - pUma1    'A1
+        pUma2 = Right(RenStr, 2) - pUma1     'A2
         hTmp = t - pUma1     'K
 
         ' When the second and third numbers are equal, neither branch runs and pyods stays 0.

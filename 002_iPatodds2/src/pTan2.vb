@@ -33,14 +33,14 @@ Public Class pTan2
         If System.IO.File.Exists((Yomi & ".tan")) = True Then
             Dim objReader As New System.IO.StreamReader((Yomi & ".tan"), System.Text.Encoding.Default)
             strData = objReader.ReadToEnd()
-            Dim Count() = Split(strData, vbCrLf)
-            kz = Count.GetUpperBound(0)
+            Dim lines() = Split(strData, vbCrLf)
+            kz = lines.GetUpperBound(0)
             ' If the file ends with a line break, the last split element is blank and the previous
             ' line is used instead. Only one trailing blank line is handled this way.
-            strData = Count(kz)
+            strData = lines(kz)
             If kz > 0 Then
                 If strData.Trim = "" Then
-                    strData = Count(kz - 1)
+                    strData = lines(kz - 1)
                 End If
             End If
             objReader.Close()

@@ -340,9 +340,8 @@ Public Class pTan3
         'オッズ情報のソート処理を行う
         For i = 1 To kz
             ' Rows whose odds read as zero get 99999.9 in the buffer, so they sort last.
-            ' This local Odz shadows the array field for the rest of the block.
-            Dim Odz As Double = Val(zOdds(i))
-            If Odz = 0# Then
+            Dim OddsVal As Double = Val(zOdds(i))
+            If OddsVal = 0# Then
                 SrtOdz(i, 1) = "99999.9"
             Else
                 SrtOdz(i, 1) = Val(zOdds(i)).ToString

@@ -266,13 +266,13 @@ Public Class pWak
 
     Public Function Week() As String
         retText = Year() & "/" & Month() & "/" & Day()
-        ' This local t hides the runner count field. If the date fails to parse, t stays at
-        ' DateTime's default and that day's weekday is returned.
-        Dim t As DateTime
-        If DateTime.TryParse(retText, t) Then
-            t = DateTime.Parse(retText) '曜日を表示（例："2008/04/12"なら土が返る）
+        ' If the date fails to parse, dt stays at DateTime's default and that day's weekday is
+        ' returned.
+        Dim dt As DateTime
+        If DateTime.TryParse(retText, dt) Then
+            dt = DateTime.Parse(retText) '曜日を表示（例："2008/04/12"なら土が返る）
         End If
-        Return (t.ToString("ddd"))
+        Return (dt.ToString("ddd"))
     End Function
 
     Public Function Label() As String
@@ -716,21 +716,21 @@ Public Class pWak
         '*　    　 No1:馬カウンタ
         '****************************************************************
 
-        Dim Color As Integer = 8
+        Dim MaxBan As Integer = 8
         Dim Ct As Integer
 
         ' With eight runners or fewer, each horse is its own bracket, so No1=0 returns 0.
-        If t <= Color Then
+        If t <= MaxBan Then
             Wakjun = No1
         Else
             ' Ct is the base number of runners per bracket. The first 8-(t Mod 8) brackets take Ct
             ' runners and the rest take Ct+1, counted back from bracket 8. For t=10, horses 1-6
             ' get brackets 1-6, 7-8 get bracket 7 and 9-10 get bracket 8.
-            Ct = Int(t / Color)
-            If No1 <= (Color - (t Mod Color)) * Ct Then
+            Ct = Int(t / MaxBan)
+            If No1 <= (MaxBan - (t Mod MaxBan)) * Ct Then
                 Wakjun = Int((No1 - 1) / Ct) + 1
             Else
-                Wakjun = Color - Int((t - No1) / (Ct + 1))
+                Wakjun = MaxBan - Int((t - No1) / (Ct + 1))
             End If
         End If
     End Function
