@@ -253,8 +253,7 @@ Public Class PAT50
 	'-----------------------------------------------------
 	' 　馬体重・増減データ出力ルーチン
 	Function Pat_Tkg() As String
-		Dim temp As String = ""
-		Dim tstr As String = "", Kaisyu As String, Batai As String = ""
+		Dim Kaisyu As String
 		UmaData = ""
 
 		For k = 1 To 18

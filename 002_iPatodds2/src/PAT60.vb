@@ -21,7 +21,6 @@ Public Class PAT60
     ''' grows to match, and seven Tan3Pay slots are added at the end.
     ''' </summary>
     Function Pat_Sei() As String
-        Dim temp As String = ""
         UmaData = ""
         For k = 1 To 7
             If Trim(Sei.Bamei(k)) = "" Then
@@ -113,7 +112,6 @@ Public Class PAT60
 	'------------------------------------------
 	' 　３連単の 出力ルーチン
 	Function Pat_Tan3() As String
-		Dim temp As String = ""
 		Dim Odds_f As Double
 		Odds = ""
 		UmaData = ""
@@ -282,9 +280,7 @@ Public Class PAT60
 	'-----------------------------------------------------
 	' 　馬体重・増減データ出力ルーチン
 	Function Pat_Tkg() As String
-		Dim temp As String = ""
-		Dim tstr As String = ""
-		Dim Kaisyu As String, Batai As String = ""
+		Dim Kaisyu As String
 		UmaData = ""
 		For k = 1 To 18
 			' A runner with no body weight becomes 10 spaces.

@@ -9,7 +9,7 @@ Module オッズビュア
     ''' combo box and list entry.
     ''' </summary>
     Public Sub Odds_Viewer()
-        Dim i, j, k As Integer
+        Dim i, j As Integer
         Dim BabaName() As String = {"札幌", "函館", "福島", "新潟", "東京", "中山", "中京", "京都", "阪神", "小倉"}
 
         ' Lbl and Wide are shared by every section below. Each section assigns both before its

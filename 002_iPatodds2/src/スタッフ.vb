@@ -96,7 +96,6 @@ Module スタッフ
 
         Dim Rc As Integer
 
-        Dim Max As Integer
         Dim m As Integer
 
         With frmDen
@@ -282,8 +281,6 @@ Module スタッフ
         Srt = New Sort
         Srt.Sort_Max_Preserve(SrtDen, KisiSum, 22, 33)
         Srt = Nothing
-
-        Max = Rc * 12 * 18
 
         m = 1
 
