@@ -23,7 +23,6 @@ Public Class PAT50
 	''' earlier payouts exist.
 	''' </summary>
 	Function Pat_Sei() As String
-		Dim temp As String = ""
 		UmaData = ""
 		For k = 1 To 7
 			' A finisher with a blank name becomes 40 spaces.
@@ -103,12 +102,10 @@ Public Class PAT50
 			End If
 		Next k
 
-        temp = Sei.PAT_50_60(UmaData)
-		return temp
+        Return Sei.PAT_50_60(UmaData)
 	End Function
 	'------------------------------------------
 	Function Pat_Fuk3() As String
-		Dim temp As String = ""
 		Dim Odds_f As Double
 		Odds = ""
 		UmaData = ""
@@ -132,12 +129,10 @@ Public Class PAT50
             End If
         Next
 
-		temp = Fuk.PAT_50_60(UmaData)
-		return temp
+		Return Fuk.PAT_50_60(UmaData)
 	End Function
 	'-----------------------------------------------
 	Function Pat_Tan() As String
-        Dim temp As String = ""
         Dim Odds_f As Double
         Odds = ""
         UmaData = ""
@@ -156,12 +151,10 @@ Public Class PAT50
             End If
         Next
 
-        temp = Tan.PAT_50_60(UmaData)
-		return temp
+        Return Tan.PAT_50_60(UmaData)
 	End Function
 	'--------------------------------------
 	Function Pat_Uma() As String
-		Dim temp As String = ""
 		Dim tstr As String = ""
         Dim Odds_f As Double
 		Odds = ""
@@ -191,13 +184,11 @@ Public Class PAT50
             End If
         Next
 
-        temp = Uma.PAT50(UmaData, Wide.HyoUma)
-		return temp
+        Return Uma.PAT50(UmaData, Wide.HyoUma)
 	End Function
 	'---------------------------------------------------
 	' 　枠連のｵｯｽﾞ出力ルーチン
 	Function Pat_Wak() As String
-		Dim temp As String = ""
 		Dim Odds_f As Double
 		UmaData = ""
 
@@ -224,13 +215,11 @@ Public Class PAT50
             UmaData = UmaData & "0 " & Trim(Wak.zWak(k)) & Odds
         Next
 
-        temp = Wak.PAT_50_60(UmaData)
-		return temp
+        Return Wak.PAT_50_60(UmaData)
 	End Function
 	'----------------------------------------
 	' 　出走馬データ出力ルーチン
 	Function Pat_Den() As String
-		Dim temp As String = ""
 		UmaData = ""
 
 		For k = 1 To 18
@@ -247,13 +236,11 @@ Public Class PAT50
 			End If
 		Next k
 
-        temp = Den.PAT_DENMA(UmaData)
-		return temp
+        Return Den.PAT_DENMA(UmaData)
 	End Function
 	'-----------------------------------------------------
 	' 　馬体重・増減データ出力ルーチン
 	Function Pat_Tkg() As String
-		Dim Kaisyu As String
 		UmaData = ""
 
 		For k = 1 To 18
@@ -268,7 +255,6 @@ Public Class PAT50
 			End If
 		Next k
 
-        Kaisyu = Den.PAT_BATAI(UmaData)
-		return Kaisyu
+        Return Den.PAT_BATAI(UmaData)
 	End Function
 End Class

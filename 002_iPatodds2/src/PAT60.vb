@@ -137,7 +137,6 @@ Public Class PAT60
 	End Function
 	'------------------------------------------
 	Function Pat_Fuk3() As String
-		Dim temp As String = ""
 		Dim Odds_f As Double
 		Odds = ""
 		UmaData = ""
@@ -159,12 +158,10 @@ Public Class PAT60
             End If
         Next
 
-		temp = Fuk.PAT_50_60(UmaData)
-		return temp
+		Return Fuk.PAT_50_60(UmaData)
 	End Function
 	'-----------------------------------------------
 	Function Pat_Tan() As String
-		Dim temp As String = ""
 		Dim Odds_f As Double
 		Odds = ""
 		UmaData = ""
@@ -183,12 +180,10 @@ Public Class PAT60
                 UmaData = UmaData & "0" & Tan.zUma1(k) & ">" & Tan.zUma2(k) & Odds
             End If
         Next
-		temp = Tan.PAT_50_60(UmaData)
-		return temp
+		Return Tan.PAT_50_60(UmaData)
 	End Function
 	'--------------------------------------
 	Function Pat_Uma() As String
-        Dim temp As String = ""
         Dim tstr As String = ""
         Dim Odds_f As Double
         Odds = ""
@@ -215,13 +210,11 @@ Public Class PAT60
                 UmaData = UmaData & "00" & Uma.zUma(k) & Odds & tstr
             End If
         Next
-        temp = Uma.PAT60(UmaData, Wide.HyoUma)
-        Return temp
+        Return Uma.PAT60(UmaData, Wide.HyoUma)
 	End Function
 	'---------------------------------------------------
 	' 　枠連のｵｯｽﾞ出力ルーチン
 	Function Pat_Wak() As String
-		Dim temp As String = ""
 		Dim Odds_f As Double
 		Odds = ""
 		UmaData = ""
@@ -253,13 +246,11 @@ Public Class PAT60
             End If
         Next
 
-        temp = Wak.PAT_50_60(UmaData)
-		return temp
+        Return Wak.PAT_50_60(UmaData)
 	End Function
 	'----------------------------------------
 	' 　出走馬データ出力ルーチン
 	Function Pat_Den() As String
-		Dim temp As String = ""
 		UmaData = ""
         For k = 1 To 18
             If Trim(Den.Bamei(k)) = "" Then
@@ -274,13 +265,11 @@ Public Class PAT60
             End If
         Next k
 
-		temp = Den.PAT_DENMA(UmaData)
-		return temp
+		Return Den.PAT_DENMA(UmaData)
 	End Function
 	'-----------------------------------------------------
 	' 　馬体重・増減データ出力ルーチン
 	Function Pat_Tkg() As String
-		Dim Kaisyu As String
 		UmaData = ""
 		For k = 1 To 18
 			' A runner with no body weight becomes 10 spaces.
@@ -293,7 +282,6 @@ Public Class PAT60
 				                    & Den.PlsMns(k) & " "
 			End If
 		Next k
-		Kaisyu = Den.PAT_BATAI(UmaData)
-		return Kaisyu
+		Return Den.PAT_BATAI(UmaData)
 	End Function
 End Class

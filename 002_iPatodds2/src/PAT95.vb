@@ -32,8 +32,6 @@ Public Class PAT95
     ''' </summary>
     Function Pat_Sei() As String
 
-        Dim tmpstr95 As String = ""
-
         UmaData = ""
 
         For k = 1 To 7
@@ -123,9 +121,7 @@ Public Class PAT95
             End If
         Next
 
-        tmpstr95 = Sei.PAT_50_60(UmaData)
-
-        Return tmpstr95
+        Return Sei.PAT_50_60(UmaData)
     End Function
 
 
@@ -244,8 +240,6 @@ Public Class PAT95
 
     Function Pat_Den() As String
 
-        Dim tmppatden As String = ""
-
         UmaData = ""
         ' 18 horse slots. An empty name gives 48 spaces.
         For k = 1 To 18
@@ -257,14 +251,10 @@ Public Class PAT95
                 UmaData = UmaData + " " + Den.Wak(k) + Den.Uma(k) + Den.Syuso(k) + " " + 受渡.StrFont(Den.Bamei(k), 18) + 受渡.StrFont(StrConv(Den.Kisi(k), VbStrConv.Narrow), 18) + "0" + Den.MinaraiNo(k) + Den.Kinryo(k)
             End If
         Next
-        tmppatden = Den.PAT_DENMA(UmaData)
-
-        Return tmppatden
+        Return Den.PAT_DENMA(UmaData)
     End Function
 
     Function Pat_Tkg() As String
-        Dim tmppatuma As String = ""
-
         UmaData = ""
         ' A horse with blank weight gets 10 spaces.
         For k = 1 To 18
@@ -274,9 +264,7 @@ Public Class PAT95
                 UmaData = UmaData + Den.Uma(k) + Den.MinaraiNo(k) + Den.Batai(k) + 受渡.StrMoji(Den.Zogen(k), 2) + Den.PlsMns(k) + " "
             End If
         Next
-        tmppatuma = Den.PAT_BATAI(UmaData)
-
-        Return tmppatuma
+        Return Den.PAT_BATAI(UmaData)
 
     End Function
 

@@ -23,8 +23,6 @@ Public Class PAT98
     ''' Result record with six wide slots and no exacta or trio payouts, finished by Sei.PAT_98.
     ''' </summary>
     Function Pat_Sei() As String
-        Dim tmpstr98 As String = ""
-
         UmaData = ""
         For k = 1 To 7
             ' A finisher with a blank name gets 40 spaces.
@@ -93,8 +91,7 @@ Public Class PAT98
         ' One 14-space block follows the six wide slots.
         UmaData &= Space(14)  '振替（単複ダミー）
 
-        tmpstr98 = Sei.PAT_98(UmaData)
-        Return tmpstr98
+        Return Sei.PAT_98(UmaData)
     End Function
 
 
@@ -103,9 +100,7 @@ Public Class PAT98
     ''' </summary>
     Function Pat_Fuk3() As String
 
-        Dim tmpFuk3 As String = ""
-
-        Return tmpFuk3
+        Return ""
 
     End Function
 
@@ -114,9 +109,7 @@ Public Class PAT98
     ''' </summary>
     Function Pat_Tan() As String
 
-        Dim tmpTan As String = ""
-
-        Return tmpTan
+        Return ""
 
     End Function
 
@@ -126,9 +119,7 @@ Public Class PAT98
     ''' </summary>
     Function Pat_Tan3() As String
 
-        Dim tmpTan3 As String = ""
-
-        Return tmpTan3
+        Return ""
 
     End Function
 
@@ -198,8 +189,6 @@ Public Class PAT98
     End Function
 
     Function Pat_Den() As String
-        Dim tmppatden As String = ""
-
         UmaData = ""
         ' 18 horse slots. An empty name gives 48 spaces.
         For k = 1 To 18
@@ -209,15 +198,11 @@ Public Class PAT98
                 UmaData = UmaData + " " + Den.Wak(k) + Den.Uma(k) + Den.Syuso(k) + " " + 受渡.StrFont(Den.Bamei(k), 18) + 受渡.StrFont(StrConv(Den.Kisi(k), VbStrConv.Narrow), 18) + "0" + Den.MinaraiNo(k) + Den.Kinryo(k)
             End If
         Next
-        tmppatden = Den.PAT_DENMA(UmaData)
-
-        Return tmppatden
+        Return Den.PAT_DENMA(UmaData)
 
     End Function
 
     Function Pat_Tkg() As String
-        Dim tmppatuma As String = ""
-
         UmaData = ""
         ' A horse with blank weight gets 10 spaces.
         For k = 1 To 18
@@ -227,9 +212,7 @@ Public Class PAT98
                 UmaData = UmaData + Den.Uma(k) + Den.MinaraiNo(k) + Den.Batai(k) + 受渡.StrMoji(Den.Zogen(k), 2) + Den.PlsMns(k) + " "
             End If
         Next
-        tmppatuma = Den.PAT_BATAI(UmaData)
-
-        Return tmppatuma
+        Return Den.PAT_BATAI(UmaData)
     End Function
 
 End Class

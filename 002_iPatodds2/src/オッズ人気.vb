@@ -302,9 +302,7 @@ Module オッズ人気
     Return ("(" & u1.ToString("00") & "-" & u2.ToString("00") & "-" & u3.ToString("00") & ")")
   End Function
   Private Function UmaSanTanStr(u1 As Integer, u2 As Integer, u3 As Integer) As String
-    Dim RetStr As String
-    RetStr = StrMoji(u1.ToString(), 2) & "-" & StrMoji(u2.ToString(), 2) & "-" & StrMoji(u3.ToString(), 2)
-    Return RetStr
+    Return StrMoji(u1.ToString(), 2) & "-" & StrMoji(u2.ToString(), 2) & "-" & StrMoji(u3.ToString(), 2)
   End Function
 
 End Module
