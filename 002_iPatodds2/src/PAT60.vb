@@ -13,7 +13,7 @@ Public Class PAT60
     Private Tan3 As pTan3 = オッズ読込.Tan3
     Private Den As pDen = オッズ読込.Den
     Private Sei As pSei = オッズ読込.Sei
-    Private i, j, k As Integer
+    Private k As Integer
     Private UmaData As String
     Private Odds As String
     ''' <summary>

@@ -19,8 +19,6 @@ Public Class PAT95
     ''' UmaData and Odds are shared by all functions. Each function clears UmaData before building
     ''' its record.
     ''' </summary>
-    Dim i As Integer
-    Dim j As Integer
     Dim k As Integer
     Dim UmaData As String
     Dim Odds As String

@@ -14,8 +14,6 @@ Public Class PAT98
     Dim Tan3 As pTan3 = オッズ読込.Tan3
     Dim Den As pDen = オッズ読込.Den
     Dim Sei As pSei = オッズ読込.Sei
-    Dim i As Integer = 0
-    Dim j As Integer = 0
     Dim k As Integer = 0
     Dim UmaData As String
     Dim Odds As String

@@ -8,8 +8,6 @@ Module PATオッズ
 
     Dim i As Integer
     Dim j As Integer
-    Dim k As Integer
-    Dim ffno As Integer
     Dim tmpFile As String
 
     Dim OdzFile As String

@@ -2,16 +2,14 @@ Option Compare Text
 
 Module オッズ人気
 
-  Dim Lbl() As String
   ''' <summary>
   ''' These counters are module-wide and shared by every routine here, so nothing called inside a
   ''' loop may change them.
   ''' </summary>
   Dim i, j, k, n As Integer
-  Dim u, w, s As Integer
+  Dim u, s As Integer
   Dim n1, n2, n3 As Integer
   Dim s1, s2, s3 As Integer
-  Dim RowTosu As Integer
   Public Sub Odds_Ninki()
 
     ' Both files are required. Exiting here happens before any grid is cleared, so the grids keep

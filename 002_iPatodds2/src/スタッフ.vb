@@ -41,8 +41,6 @@ Module スタッフ
     Public KisiSum As Integer
     Public ChokSum As Integer
 
-    Private Lbl() As String = Nothing
-
     ''' <summary>
     ''' Every field is kept as the text read from the files.
     ''' </summary>
