@@ -11,13 +11,13 @@ Module PATオッズ
     Dim tmpFile As String
 
     Dim OdzFile As String
-    Dim Yomi As String
+    Dim Denma As String
     Dim Batai As String
     Dim Odds As String
 
     ''' <summary>
     ''' PatType selects the terminal format: 0 PAT95, 1 PAT98, 2 PAT50, 3 PAT60. Any other value
-    ''' leaves Yomi and Batai holding the previous race's text. Runs once per race day for each of
+    ''' leaves Denma and Batai holding the previous race's text. Runs once per race day for each of
     ''' twelve races.
     ''' </summary>
     Public Sub Pat_Odds_Manual(ByVal PatType As Integer)
@@ -43,22 +43,22 @@ Module PATオッズ
                 Select Case PatType
                     Case 0
                         obj95 = New PAT95
-                        Yomi = obj95.Pat_Den
+                        Denma = obj95.Pat_Den
                         Batai = obj95.Pat_Tkg
                         Odds = obj95.Pat_Wak
                     Case 1
                         obj98 = New PAT98
-                        Yomi = obj98.Pat_Den
+                        Denma = obj98.Pat_Den
                         Batai = obj98.Pat_Tkg
                         Odds = obj98.Pat_Wak
                     Case 2
                         obj50 = New PAT50
-                        Yomi = obj50.Pat_Den
+                        Denma = obj50.Pat_Den
                         Batai = obj50.Pat_Tkg
                         Odds = obj50.Pat_Wak
                     Case 3
                         obj60 = New PAT60
-                        Yomi = obj60.Pat_Den
+                        Denma = obj60.Pat_Den
                         Batai = obj60.Pat_Tkg
                         Odds = obj60.Pat_Wak
                 End Select
@@ -72,7 +72,7 @@ Module PATオッズ
                     ' False overwrites any file of the same name. Encoding.Default is the system
                     ' ANSI code page.
                     With New System.IO.StreamWriter(PatPath & OdzFile, False, System.Text.Encoding.Default)
-                        .WriteLine(Yomi)
+                        .WriteLine(Denma)
                         .Close()
                         .Dispose()
                     End With
