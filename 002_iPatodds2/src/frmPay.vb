@@ -39,9 +39,9 @@ Public Class frmPay
     Private Sub frmPay_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim i As Integer
         Dim j As Integer
-        Dim HEAD继ARRAY() As String = Nothing
+        Dim HEADARRAY() As String = Nothing
 
-        HEAD继ARRAY = {"単勝", "配当",
+        HEADARRAY = {"単勝", "配当",
                        "複勝", "配当", "複勝", "配当",
                        "枠連", "配当",
                        "馬連", "配当",
@@ -79,7 +79,7 @@ Public Class frmPay
             .EditMode = DataGridViewEditMode.EditProgrammatically
             .RowHeadersWidth = 42
             .RowCount = 36
-            .ColumnCount = HEAD继ARRAY.Length
+            .ColumnCount = HEADARRAY.Length
 
             '行ヘッダにレース番号
             .TopLeftHeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
@@ -92,14 +92,14 @@ Public Class frmPay
                     ' Even-numbered races are shaded across every column so the three-row groups
                     ' alternate.
                     Case 2, 4, 6, 8, 10, 12
-                        For j = 0 To HEAD继ARRAY.Length - 1
+                        For j = 0 To HEADARRAY.Length - 1
                             .Item(j, i * 3 - 3).Style.BackColor = Color.LightCyan
                             .Item(j, i * 3 - 2).Style.BackColor = Color.LightCyan
                             .Item(j, i * 3 - 1).Style.BackColor = Color.LightCyan
                         Next
                 End Select
             Next
-            HEAD继ARRAY = {"単勝", "配当",
+            HEADARRAY = {"単勝", "配当",
                            "複勝", "配当", "複勝", "配当",
                            "枠連", "配当",
                            "馬連", "配当",
@@ -109,8 +109,8 @@ Public Class frmPay
                            "３連単", "配当",
                            "返還", "返還"}
 
-            For i = 0 To HEAD继ARRAY.Length - 1
-                .Columns(i).Name = HEAD继ARRAY(i)
+            For i = 0 To HEADARRAY.Length - 1
+                .Columns(i).Name = HEADARRAY(i)
                 .Columns(i).Width = 100
                 .Columns(i).HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                 .Columns(i).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
