@@ -99,16 +99,6 @@ Public Class frmPay
                         Next
                 End Select
             Next
-            HEADARRAY = {"単勝", "配当",
-                           "複勝", "配当", "複勝", "配当",
-                           "枠連", "配当",
-                           "馬連", "配当",
-                           "馬単", "配当",
-                           "ワイド", "配当", "ワイド", "配当",
-                           "３連複", "配当",
-                           "３連単", "配当",
-                           "返還", "返還"}
-
             For i = 0 To HEADARRAY.Length - 1
                 .Columns(i).Name = HEADARRAY(i)
                 .Columns(i).Width = 100
