@@ -12,27 +12,22 @@ Module JraSei
         Dim HtmlCls As String
         Dim Select_flg As Boolean
         Dim htd As HtmlDocument
-        Dim tmp2 As String = ""
         Dim tmp As String = ""
         Dim tmp_p As String = ""
         Dim Url As String = "http://jra.jp/"
         Dim WB1H As String
         Dim Sp As String = ""
-        Dim Kz As Integer
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim BabaNo As Integer = 0
         Dim Gn As Integer = 0
         Dim n As TimeSpan
-        Dim SeiStr As String
         Dim Dt As DateTime
         Dim Kai As Integer = 0
         Dim G1 As getSei
 
-        Dim tmp3() As String = Nothing
         Dim tmp4() As String = Nothing
         Dim fromHH, toHH As Integer
-        Dim fromMM, toMM As Integer
 
         Dim StartTime As DateTime = Now
 
@@ -324,20 +319,11 @@ Module JraSei
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim x As Integer = 0
-        Dim Cnt As Integer = 0
-        Dim RaceStr As String
-        Dim RaceNo As Integer
-        Dim RaceTmp() As String
         Dim fromHH As Integer = 0
         Dim toHH As Integer = 0
-        Dim HtmlID As String
-        Dim Babacd As String = ""
-        Dim RaceCnt As Integer = 0
         Dim renban As Integer = 0
 
         Dim RaceCnt1 As String
-        Dim BabaKaiNichi As String
-        Dim BabaKaiNichiName As String
         Dim Hidy As String = ""
 
         Dim BabaAll(0 To 9) As String
@@ -607,8 +593,6 @@ Module JraSei
 
         End With
 
-        Dim aHH As String = ""
-        Dim aMM As String = ""
 
         Dim Dt As DateTime
 
@@ -664,22 +648,19 @@ Module JraSei
         Dim G3 As getTan2
         Dim G4 As getTan3
         Dim G5 As getUma
-        Dim G6 As getWak
         Dim G7 As getWide
         Dim tmp As String
         Dim x1 As Integer = 0
         Dim x2 As Integer = 0
         Dim x3 As Integer
         Dim key3(6) As String
-        Dim rec() As String = Nothing
         Dim rec1() As String
         Dim OdzKey As String
         Dim SetKey As String
         Dim Url As String
-        Dim htd As HtmlDocument
         Dim htc As HtmlElementCollection
         Dim ul As HtmlElementCollection
-        Dim tmp1, tmp2, tmp3, tmp4 As String
+        Dim tmp3, tmp4 As String
         Dim H As Integer
 
         ' key3 supplies the captions for the bet type at each rec1 index. Index 0 is not used as a

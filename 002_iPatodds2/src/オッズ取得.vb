@@ -57,8 +57,6 @@ Module オッズ取得
 
         frmMain.Text = "開催情報読込中。。。"
 
-        Dim boolBabaRead As Boolean = False
-
         Dim C As Integer
         Dim R As Integer
         Dim K As Integer
@@ -267,7 +265,6 @@ Module オッズ取得
             FuncItem(6) = "３連単"
 
             Sei = False
-            Dim Wurl As String = ""
 
             frmMain.Text = "オッズ取得開始。。。"
 
@@ -275,7 +272,6 @@ Module オッズ取得
             Dim POSTURL2 As String = "http://jra.jp/JRADB/accessO.html"
 
             Dim Fuk As getTan = Nothing
-            Dim Waku As getWak = Nothing
             Dim Uma As getUma = Nothing
             Dim Tan As getTan2 = Nothing
             Dim Tan3 As getTan3 = Nothing
@@ -293,8 +289,6 @@ Module オッズ取得
                     Exit For
                 End If
 
-                Dim Race_Time As Date = Nothing
-
                 '取得年月日
                 '****************
                 Dim DayYYYYMMDD As String = KS(i).Date8
@@ -307,14 +301,6 @@ Module オッズ取得
                 For C = 1 To 12
 
                     If KeyCheck(C) And Val(DayYYYYMMDD) > 19810313 AndAlso (Pdk(i).Odds(0, 0) = "○" Or OdzOnly Or AllOdz Or Fuku) Then
-                        Dim HTML As String = ""
-                        Dim dt8 As String = DayYYYYMMDD & " " & KS(i).Start(C)
-                        Dim SaveFile As String = OdzPath &
-                                                             Left(DayYYYYMMDD, 4) & "\" &
-                                                             KS(i).Baba &
-                                                             DayYYYYMMDD &
-                                                             Format(C, "00")
-
                         Dim HondaiText As String =
                                 StrFont(Left(KS(i).Hondai(C), 15), 30) &
                                 StrFont(Left(KS(i).Joken(C), 13), 26) &

@@ -121,7 +121,6 @@ Module パドック
     Public Sub Padock_Kakutei()
         i = frmMain.ToolStripComboBox8.SelectedIndex
 
-        Dim Run(8) As Boolean
         Dim Yomi As String
         Dim Base As String
         ' This replaces the module-wide array, so later loads also see eight entries. They index

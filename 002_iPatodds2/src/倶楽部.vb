@@ -34,7 +34,6 @@ Module 倶楽部
         Dim Form1, Form2, Form3 As MSHTML.IHTMLFormElement
 
         '投票用
-        Dim t As New Guid("0002DF01-0000-0000-C000-000000000046")
         ' A new browser is created for every login and released at the end of this routine, so
         ' HtmPost only works while this routine runs.
         ie = CreateObject("InternetExplorer.Application")
@@ -140,7 +139,6 @@ Module 倶楽部
         Dim Form1, Form2, Form3 As MSHTML.IHTMLFormElement
 
         '投票用
-        Dim t As New Guid("0002DF01-0000-0000-C000-000000000046")
         ie = CreateObject("InternetExplorer.Application")
         ie.Visible = True
 

@@ -67,14 +67,14 @@ Module 開催情報
 
     Public Sub KAISAI_FILE()
         KsSum = 0
-        Dim z, K, R, I, L, F, Maeuri, ODZL, H, Cur_Index, Cur_Day, ZERO, MaeuriC, BTC, workT As Integer
+        Dim K, R, Maeuri, ODZL, Cur_Index, MaeuriC, BTC As Integer
         Dim Cur_Date As Date
         Dim min As TimeSpan
-        Dim workL, workB As Boolean
+        Dim workL As Boolean
         Dim BK As String = ""
         Cur_Date = Now
 
-        Dim sum, k4 As Integer
+        Dim sum As Integer
         Dim opts() As Boolean
         With frmMain
             Dim BTC2 As Integer = .CheckedListBox2.Items.Count()
