@@ -58,7 +58,7 @@ Module JraPay
         Dim i As Integer = 0
         Dim count As Integer = 0
         Dim KenCode As String = ""                     '競馬協会場コード
-        Dim KenTanslate As String = ""
+        Dim ItemText As String = ""
         Dim start_time As Date
         Dim end_time As TimeSpan
 
@@ -93,8 +93,8 @@ Module JraPay
                             ' "abc')". That is, Mid(…, 33, 37 - 33) = "abc".
                             IDX2 = InStr(Yomi, "/JRADB/accessH.html','") + Len("/JRADB/accessH.html','")
                             LEN2 = InStr(Yomi, "')")
-                            KenTanslate = Mid(Yomi, IDX2, LEN2 - IDX2)
-                            HtmPost("http://jra.jp/JRADB/accessD.html", "cname=" & KenTanslate)             '日付指定
+                            ItemText = Mid(Yomi, IDX2, LEN2 - IDX2)
+                            HtmPost("http://jra.jp/JRADB/accessD.html", "cname=" & ItemText)             '日付指定
                             Exit For
                         End If
                     End If
@@ -108,7 +108,7 @@ Module JraPay
             ReDim LIST(0)
             For i = 0 To .All.Count - 1
                 DoEvents()
-                KenTanslate = Trim(.All(i).InnerText)
+                ItemText = Trim(.All(i).InnerText)
                 Yomi = Trim(.All(i).InnerHtml)
                 ' Race-day buttons are collected only up to the past-payouts image. Anything after
                 ' it is ignored.
@@ -118,7 +118,7 @@ Module JraPay
                 ' Only race-day buttons whose text has both 回 and 日 and that carry a doAction call
                 ' are kept.
                 If .All(i).TagName = "TD" AndAlso .All(i).GetAttribute("className") = "kaisaiBtn" Then
-                    If InStr(KenTanslate, "回") <> 0 And InStr(KenTanslate, "日") <> 0 Then
+                    If InStr(ItemText, "回") <> 0 And InStr(ItemText, "日") <> 0 Then
                         If InStr(Yomi, "return doAction('/JRADB/accessH.html','") <> 0 Then
                             count = count + 1               '開催日付リストカウント
                             'ＪＲＡ指定
@@ -179,7 +179,7 @@ Module JraPay
         Dim RaceNo As Integer = 0
         Dim Tokusyu As String = ""
         Dim KenCode As String = ""                     '競馬協会場コード
-        Dim KenTanslate As String
+        Dim ItemText As String
         Dim Honbi As String = ""
         Dim Day As String = ""
         Dim Mojiretu As String = ""
@@ -201,7 +201,7 @@ Module JraPay
             For i = 0 To .All.Count - 1
                 DoEvents()
                 If i = .All.Count Then Exit For
-                KenTanslate = Trim(.All(i).InnerText)
+                ItemText = Trim(.All(i).InnerText)
                 Yomi = Trim(.All(i).InnerHtml)
                 ' A white or light-blue row starts a new finishing-order row, so the cell counter
                 ' restarts and columns 1 to 5 map to place, bracket, horse number, horse name and
@@ -213,31 +213,31 @@ Module JraPay
                 ' cleared so the cells that follow are not taken as part of the previous race.
                 If .All(i).TagName.ToUpper = "P" AndAlso .All(i).GetAttribute("className") = "specialRace" Then
                     j = 0 : Tokusyu = "" : max_henkan = 0
-                    KenTanslate = ArrayCSV(KenTanslate)                                                     '特殊レース
+                    ItemText = ArrayCSV(ItemText)                                                     '特殊レース
                     ' Commas are removed first, then Val reads the leading digits, so "11R..."
                     ' gives race 11. Races has slots 0 to 12.
-                    RaceNo = CInt(Val(KenTanslate))
+                    RaceNo = CInt(Val(ItemText))
                     ' Initialize reallocates every array, so a repeated heading for the same race
                     ' discards what was read for it.
                     Races(RaceNo).Initialize()                             '初期化
-                    frmMain.ToolStripStatusLabel4.Text = Day & " " & KenTanslate
+                    frmMain.ToolStripStatusLabel4.Text = Day & " " & ItemText
                 End If
 
                 If .All(i).TagName.ToUpper = "TD" Then
                     Dim KN As String
                     KN = .All(i).GetAttribute("className")
                     If KN = "header3" Then
-                        KenTanslate = ArrayCSV(KenTanslate)
-                        If InStr(KenTanslate, "月") <> 0 And InStr(KenTanslate, "日（") <> 0 And InStr(KenTanslate, "）") <> 0 Then
+                        ItemText = ArrayCSV(ItemText)
+                        If InStr(ItemText, "月") <> 0 And InStr(ItemText, "日（") <> 0 And InStr(ItemText, "）") <> 0 Then
                             ' This keeps the text up to and including the 日 of the date, for
                             ' example "Y年M月D日". That date is parsed later to name the file.
-                            Honbi = Left(KenTanslate, InStr(KenTanslate, "日（"))           '年月日取得
+                            Honbi = Left(ItemText, InStr(ItemText, "日（"))           '年月日取得
                         End If
-                        If InStr(KenTanslate, "回") <> 0 And InStr(KenTanslate, "日") <> 0 Then
+                        If InStr(ItemText, "回") <> 0 And InStr(ItemText, "日") <> 0 Then
                             ' This is the text after the first "）", which holds the meeting
                             ' number, venue and day number. Day is only shown on the status bar.
-                            Mojiretu = Right(KenTanslate, Len(KenTanslate) - InStr(KenTanslate, "）"))              '開催式間取得
-                            Day = Trim(Right(KenTanslate, Len(Mojiretu) - InStr(Mojiretu, "）")))
+                            Mojiretu = Right(ItemText, Len(ItemText) - InStr(ItemText, "）"))              '開催式間取得
+                            Day = Trim(Right(ItemText, Len(Mojiretu) - InStr(Mojiretu, "）")))
                             ' KaisaiNum keeps its trailing 回. Val later reads only the leading
                             ' digits, so "5回" becomes 5.
                             KaisaiNum = Trim(Left(Mojiretu, InStr(Mojiretu, "回"))).Trim
@@ -245,7 +245,7 @@ Module JraPay
                             ' matches, KenCode keeps its earlier value.
                             Dim KN2() As String = {"札幌", "函館", "福島", "新潟", "東京", "中山", "中京", "京都", "阪神", "小倉"}
                             For k = 0 To UBound(KN2)
-                                If InStr(KenTanslate, KN2(k)) <> 0 Then
+                                If InStr(ItemText, KN2(k)) <> 0 Then
                                     KenCode = KN2(k)
                                     Exit For
                                 End If
@@ -260,13 +260,13 @@ Module JraPay
                         End If
                     End If
 
-                    If KN = "header3Text" AndAlso InStr(KenTanslate, "払戻期限") <> 0 Then
-                        KenTanslate = ArrayCSV(KenTanslate)
-                        HenkanKB = KenTanslate
+                    If KN = "header3Text" AndAlso InStr(ItemText, "払戻期限") <> 0 Then
+                        ItemText = ArrayCSV(ItemText)
+                        HenkanKB = ItemText
                     End If
 
-                    If Tokusyu = "" AndAlso (KN = "gray12" And .All(i).GetAttribute("bgColor").ToLower = "#eeeece") AndAlso InStr(KenTanslate, "m") <> 0 Then            '着順除外
-                        KenTanslate = ArrayCSV(KenTanslate)
+                    If Tokusyu = "" AndAlso (KN = "gray12" And .All(i).GetAttribute("bgColor").ToLower = "#eeeece") AndAlso InStr(ItemText, "m") <> 0 Then            '着順除外
+                        ItemText = ArrayCSV(ItemText)
                     End If
                     If Yomi.ToUpper = "<STRONG>タイム<BR>(着差)</STRONG>" Then
                         Tokusyu = "着差"
@@ -274,7 +274,7 @@ Module JraPay
                     ' A header7 cell names the bet type. Every following TD belongs to it until
                     ' the next header7 or race heading.
                     If KN = "header7" Then                      '券種区分見出し
-                        Tokusyu = KenTanslate
+                        Tokusyu = ItemText
                         j = 0 : MAX_RACE = 0
                     End If
                     '------着差情報取得--------------------------------------------
@@ -287,7 +287,7 @@ Module JraPay
                         ' rows.
                         If MAX_SEISEKI = 1 Then
                             j = j + 1
-                            Races(RaceNo).Sei(j).Chaku = KenTanslate
+                            Races(RaceNo).Sei(j).Chaku = ItemText
                         End If
                         If MAX_SEISEKI = 2 Then
                             ' The bracket number comes only from the waku image file name. If none
@@ -318,27 +318,27 @@ Module JraPay
                             End If
                         End If
                         If MAX_SEISEKI = 3 Then
-                            Races(RaceNo).Sei(j).Uma = KenTanslate
+                            Races(RaceNo).Sei(j).Uma = ItemText
                         End If
                         If MAX_SEISEKI = 4 Then
-                            Races(RaceNo).Sei(j).Bamei = KenTanslate
+                            Races(RaceNo).Sei(j).Bamei = ItemText
                         End If
                         If MAX_SEISEKI = 5 Then
-                            Races(RaceNo).Sei(j).Time = KenTanslate
+                            Races(RaceNo).Sei(j).Time = ItemText
                         End If
                     End If
 
                     '------払戻し情報取得--------------------------------------------
                     '単勝
-                    If Tokusyu = "単勝" And Tokusyu <> KenTanslate Then
-                        ' The Tokusyu <> KenTanslate test skips the header7 cell itself. j then
+                    If Tokusyu = "単勝" And Tokusyu <> ItemText Then
+                        ' The Tokusyu <> ItemText test skips the header7 cell itself. j then
                         ' counts cells within the bet type: 1 is the horse or combination, 2 the
                         ' payout, 3 the popularity.
                         j = j + 1
                         ' A cell with no <BR> holds one entry and always goes to slot 1. A cell
                         ' with <BR> holds one entry per line.
                         If InStr(Yomi.ToUpper, "<BR>") = 0 Then
-                            Mojiretu = KenTanslate
+                            Mojiretu = ItemText
                             If InStr(Mojiretu, "円") <> 0 Then
                                 ' Only the last character is removed, so this assumes 円 ends the
                                 ' text: "1,230円" becomes "1,230". Commas stay in payouts, because
@@ -362,7 +362,7 @@ Module JraPay
                                 Races(RaceNo).Tan(1).Ninki = Mojiretu
                             End If
                         Else
-                            Row = Split(KenTanslate, vbCrLf)
+                            Row = Split(ItemText, vbCrLf)
                             For n = LBound(Row) To UBound(Row)
                                 DoEvents()
                                 Mojiretu = Trim(Row(n))
@@ -390,10 +390,10 @@ Module JraPay
                                 End If
                             Next
                         End If
-                    ElseIf Tokusyu = "馬単" And Tokusyu <> KenTanslate Then
+                    ElseIf Tokusyu = "馬単" And Tokusyu <> ItemText Then
                         j = j + 1
                         If InStr(Yomi.ToUpper, "<BR>") = 0 Then
-                            Mojiretu = KenTanslate
+                            Mojiretu = ItemText
                             If InStr(Mojiretu, "円") <> 0 Then
                                 Mojiretu = Left(Mojiretu, Len(Mojiretu) - 1)
                             End If
@@ -410,7 +410,7 @@ Module JraPay
                                 Races(RaceNo).Tan2(1).Ninki = Mojiretu
                             End If
                         Else
-                            Row = Split(KenTanslate, vbCrLf)
+                            Row = Split(ItemText, vbCrLf)
                             For n = LBound(Row) To UBound(Row)
                                 Mojiretu = Trim(Row(n))
                                 If Trim(Mojiretu) <> "" Then
@@ -434,10 +434,10 @@ Module JraPay
                             Next
                         End If
                         '複勝
-                    ElseIf Tokusyu = "複勝" And Tokusyu <> KenTanslate Then
+                    ElseIf Tokusyu = "複勝" And Tokusyu <> ItemText Then
                         j = j + 1
                         If InStr(Yomi.ToUpper, "<BR>") = 0 Then
-                            Mojiretu = KenTanslate
+                            Mojiretu = ItemText
                             If InStr(Mojiretu, "円") <> 0 Then
                                 Mojiretu = Left(Mojiretu, Len(Mojiretu) - 1)
                             End If
@@ -454,7 +454,7 @@ Module JraPay
                                 Races(RaceNo).Fuk(1).Ninki = Mojiretu
                             End If
                         Else
-                            Row = Split(KenTanslate, vbCrLf)
+                            Row = Split(ItemText, vbCrLf)
                             For n = LBound(Row) To UBound(Row)
                                 Mojiretu = Trim(Row(n))
                                 If Trim(Mojiretu) <> "" Then
@@ -478,10 +478,10 @@ Module JraPay
                             Next
                         End If
                         'ワイド
-                    ElseIf Tokusyu = "ワイド" And Tokusyu <> KenTanslate Then
+                    ElseIf Tokusyu = "ワイド" And Tokusyu <> ItemText Then
                         j = j + 1
                         If InStr(Yomi.ToUpper, "<BR>") = 0 Then
-                            Mojiretu = KenTanslate
+                            Mojiretu = ItemText
                             If InStr(Mojiretu, "円") <> 0 Then
                                 Mojiretu = Left(Mojiretu, Len(Mojiretu) - 1)
                             End If
@@ -498,7 +498,7 @@ Module JraPay
                                 Races(RaceNo).Wide(1).Ninki = Mojiretu
                             End If
                         Else
-                            Row = Split(KenTanslate, vbCrLf)
+                            Row = Split(ItemText, vbCrLf)
                             For n = LBound(Row) To UBound(Row)
                                 Mojiretu = Trim(Row(n))
                                 If Trim(Mojiretu) <> "" Then
@@ -522,10 +522,10 @@ Module JraPay
                             Next
                         End If
                         '枠連
-                    ElseIf Tokusyu = "枠連" And Tokusyu <> KenTanslate Then
+                    ElseIf Tokusyu = "枠連" And Tokusyu <> ItemText Then
                         j = j + 1
                         If InStr(Yomi.ToUpper, "<BR>") = 0 Then
-                            Mojiretu = KenTanslate
+                            Mojiretu = ItemText
                             If InStr(Mojiretu, "円") <> 0 Then
                                 Mojiretu = Left(Mojiretu, Len(Mojiretu) - 1)
                             End If
@@ -542,7 +542,7 @@ Module JraPay
                                 Races(RaceNo).Wak(1).Ninki = Mojiretu
                             End If
                         Else
-                            Row = Split(KenTanslate, vbCrLf)
+                            Row = Split(ItemText, vbCrLf)
                             For n = LBound(Row) To UBound(Row)
                                 Mojiretu = Trim(Row(n))
                                 If Trim(Mojiretu) <> "" Then
@@ -566,10 +566,10 @@ Module JraPay
                             Next
                         End If
                         '３連複
-                    ElseIf Tokusyu = "３連複" And Tokusyu <> KenTanslate Then
+                    ElseIf Tokusyu = "３連複" And Tokusyu <> ItemText Then
                         j = j + 1
                         If InStr(Yomi.ToUpper, "<BR>") = 0 Then
-                            Mojiretu = KenTanslate
+                            Mojiretu = ItemText
                             If InStr(Mojiretu, "円") <> 0 Then
                                 Mojiretu = Left(Mojiretu, Len(Mojiretu) - 1)
                             End If
@@ -586,7 +586,7 @@ Module JraPay
                                 Races(RaceNo).Fuk3(1).Ninki = Mojiretu
                             End If
                         Else
-                            Row = Split(KenTanslate, vbCrLf)
+                            Row = Split(ItemText, vbCrLf)
                             For n = LBound(Row) To UBound(Row)
                                 Mojiretu = Trim(Row(n))
                                 If Trim(Mojiretu) <> "" Then
@@ -610,10 +610,10 @@ Module JraPay
                             Next
                         End If
                         '馬連
-                    ElseIf Tokusyu = "馬連" And Tokusyu <> KenTanslate Then
+                    ElseIf Tokusyu = "馬連" And Tokusyu <> ItemText Then
                         j = j + 1
                         If InStr(Yomi.ToUpper, "<BR>") = 0 Then
-                            Mojiretu = KenTanslate
+                            Mojiretu = ItemText
                             If InStr(Mojiretu, "円") <> 0 Then
                                 Mojiretu = Left(Mojiretu, Len(Mojiretu) - 1)
                             End If
@@ -630,7 +630,7 @@ Module JraPay
                                 Races(RaceNo).Uma(1).Ninki = Mojiretu
                             End If
                         Else
-                            Row = Split(KenTanslate, vbCrLf)
+                            Row = Split(ItemText, vbCrLf)
                             For n = LBound(Row) To UBound(Row)
                                 Mojiretu = Trim(Row(n))
                                 If Trim(Mojiretu) <> "" Then
@@ -654,10 +654,10 @@ Module JraPay
                             Next
                         End If
                         '３連単
-                    ElseIf Tokusyu = "３連単" And Tokusyu <> KenTanslate Then
+                    ElseIf Tokusyu = "３連単" And Tokusyu <> ItemText Then
                         j = j + 1
                         If InStr(Yomi.ToUpper, "<BR>") = 0 Then
-                            Mojiretu = KenTanslate
+                            Mojiretu = ItemText
                             If InStr(Mojiretu, "円") <> 0 Then
                                 Mojiretu = Left(Mojiretu, Len(Mojiretu) - 1)
                             End If
@@ -674,7 +674,7 @@ Module JraPay
                                 Races(RaceNo).Tan3(1).Ninki = Mojiretu
                             End If
                         Else
-                            Row = Split(KenTanslate, vbCrLf)
+                            Row = Split(ItemText, vbCrLf)
                             For n = LBound(Row) To UBound(Row)
                                 Mojiretu = Trim(Row(n))
                                 If Trim(Mojiretu) <> "" Then
@@ -710,7 +710,7 @@ Module JraPay
                                 ' Splitting on 返還 turns "返還馬番 5 返還枠番 3" into "", "馬番 5", "枠番 3".
                                 ' The two-character label is cut off below and each value is
                                 ' fitted to 6 columns.
-                                ARRY = Split(KenTanslate, "返還")
+                                ARRY = Split(ItemText, "返還")
                                 ' j doubles as the loop index here, so after this block the 3連単
                                 ' cell counter holds the last index plus one, not the cell count.
                                 For j = LBound(ARRY) To UBound(ARRY)
@@ -727,7 +727,7 @@ Module JraPay
                                 max_henkan = max_henkan + 1
                                 Races(RaceNo).Henkan(max_henkan) = Y4
                             Else
-                                Row = Split(KenTanslate, vbCrLf)
+                                Row = Split(ItemText, vbCrLf)
                                 For n = LBound(Row) To UBound(Row)      'レース別
                                     Y4 = ""
                                     Mojiretu = Trim(Row(n))             '列別
