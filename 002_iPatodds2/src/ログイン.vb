@@ -4,7 +4,7 @@ Module ログイン
     ''' <summary>
     ''' Option Compare Text makes this name test case-insensitive.
     ''' </summary>
-    Public Function FormViwer() As Boolean
+    Public Function FormViewer() As Boolean
         Dim Pp As Boolean = False
         For Each F As Form In My.Application.OpenForms
             If F.Name = "frmIE" Then

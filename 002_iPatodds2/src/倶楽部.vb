@@ -223,7 +223,7 @@ Module 倶楽部
         ' header line must end with CR LF.
         Dim encode As Encoding = System.Text.Encoding.GetEncoding("euc-jp")
         Dim web As Object = encode.GetBytes(POST) 'POSTデータの送信データ
-        Dim targetFluamName As Object = "" 'ターゲットフレーム名
+        Dim targetFrameName As Object = "" 'ターゲットフレーム名
         Dim resultFlg As Boolean = False 'complete待ち結果
         HtmPost = False '結果戻り値
         Dim endTime As DateTime
@@ -245,7 +245,7 @@ Module 倶楽部
                         '　　引数３　ターゲットフレーム名
                         '　　引数４　POSTデータの送信データ
                         '　　引数５　ヘッダー（POSTデータのタイプ）
-                        .Navigate(URL, , targetFluamName, web, postdata)
+                        .Navigate(URL, , targetFrameName, web, postdata)
                 End Select
                 While Now < endTime
                     ' DoEvents keeps the form responsive and lets the browser's events run while
