@@ -275,7 +275,7 @@ Module オッズ取得
             Dim Uma As getUma = Nothing
             Dim Tan As getTan2 = Nothing
             Dim Tan3 As getTan3 = Nothing
-            Dim Wak As getFuk3 = Nothing
+            Dim Fuk3 As getFuk3 = Nothing
             Dim Wide As getWide = Nothing
 
             '------------------------------------------------------
@@ -389,10 +389,10 @@ Module オッズ取得
                                         GC.Collect()
 
                                     Case 5
-                                        Wak = New getFuk3
+                                        Fuk3 = New getFuk3
 
-                                        Wak.Get_Odds()
-                                        Wak = Nothing
+                                        Fuk3.Get_Odds()
+                                        Fuk3 = Nothing
                                         GC.Collect()
 
                                     Case 6
