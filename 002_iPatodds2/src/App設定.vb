@@ -129,25 +129,25 @@ Module App設定
     ''' <summary>
     ''' "" or "\" gives AppPath(), and "C:\data" gives "C:\data\".
     ''' </summary>
-    Public Function chkPath(Yomi As String) As String
-        If Yomi = "\" Or Yomi = "" Then
+    Public Function chkPath(Folder As String) As String
+        If Folder = "\" Or Folder = "" Then
             Return AppPath()
-        ElseIf Right(Yomi, 1) <> "\" Then
-            Return Yomi & "\"
+        ElseIf Right(Folder, 1) <> "\" Then
+            Return Folder & "\"
         End If
-        Return Yomi
+        Return Folder
     End Function
 
     ''' <summary>
     ''' Works like chkPath but falls back to a named subfolder, so ("", "Log") gives AppPath() &amp;
     ''' "Log\".
     ''' </summary>
-    Private Function DirPath(Yomi As String, Entry As String) As String
-        Dim strTmp As String = Yomi
-        If Yomi = "\" Or Yomi = "" Then
+    Private Function DirPath(Folder As String, Entry As String) As String
+        Dim strTmp As String = Folder
+        If Folder = "\" Or Folder = "" Then
             strTmp = AppPath() & Entry & "\"
-        ElseIf Right(Yomi, 1) <> "\" Then
-            strTmp = Yomi & "\"
+        ElseIf Right(Folder, 1) <> "\" Then
+            strTmp = Folder & "\"
         End If
         Return strTmp
     End Function

@@ -50,14 +50,14 @@ Module パドック
     'パドック情報（オッズ）が更新されているレースがあるもの表示
     'パドックの"○"(オッズ発表)
 
-    Private Function Odds_Kakutei(ByVal Index As Integer, ByVal Yomi As String) As Boolean
+    Private Function Odds_Kakutei(ByVal Index As Integer, ByVal FileName As String) As Boolean
         ' Only the last non-blank line is read. A missing file, or a file of a single line, reads
         ' as not confirmed.
         Dim Flg As Boolean = False
         Dim Pdk As String = ""
 
-        If System.IO.File.Exists(Yomi) Then
-            Dim sr As New System.IO.StreamReader(Yomi, System.Text.Encoding.Default)
+        If System.IO.File.Exists(FileName) Then
+            Dim sr As New System.IO.StreamReader(FileName, System.Text.Encoding.Default)
             Dim Str As String = sr.ReadToEnd()
             Dim Lbl() As String = Split(Str, vbCrLf, , CompareMethod.Text)
             Dim UB As Integer = Lbl.GetUpperBound(0)
@@ -121,7 +121,7 @@ Module パドック
     Public Sub Padock_Kakutei()
         i = frmMain.ToolStripComboBox8.SelectedIndex
 
-        Dim Yomi As String
+        Dim RacePath As String
         Dim Base As String
         ' This replaces the module-wide array, so later loads also see eight entries. They index
         ' only 0–6, which stay the same.
@@ -132,7 +132,7 @@ Module パドック
             ' end in "R07.tan".
             Base = App設定.OdzPath & 開催情報.KS(i).Year & "\" & 開催情報.KS(i).Baba & 開催情報.KS(i).Date8 & "R"
             For j = 1 To 12
-                Yomi = Base & j.ToString("00")
+                RacePath = Base & j.ToString("00")
                 For k = 0 To 7
                     ' Item takes the column first and then the row, so races run across columns
                     ' and file kinds run down rows.
@@ -141,13 +141,13 @@ Module パドック
                 ' Blank means no file, "×" a race rejected by KeyCheck, "△" unconfirmed and "○"
                 ' confirmed.
                 For k = 0 To 7
-                    If System.IO.File.Exists(Yomi & Lbl(k)) = False Then
+                    If System.IO.File.Exists(RacePath & Lbl(k)) = False Then
                         .Item(j - 1, k).Value = ""
                     Else
                         If KeyCheck(j) = False Then
                             .Item(j - 1, k).Value = "×"
                         Else
-                            If Odds_Kakutei(k, Yomi & Lbl(k)) = False Then
+                            If Odds_Kakutei(k, RacePath & Lbl(k)) = False Then
                                 .Item(j - 1, k).Value = "△"
                             Else
                                 .Item(j - 1, k).Value = "○"
@@ -173,7 +173,7 @@ Module パドック
         ReDim Pdk(開催情報.KsSum)
 
         Dim Run(8) As Boolean
-        Dim Yomi As String
+        Dim RacePath As String
         Dim Base As String
 
         For i = 1 To 開催情報.KsSum
@@ -192,21 +192,21 @@ Module パドック
                         ' Bet types ruled out by the runner count stay blank.
                         Call Odds_Tosu(Run, intVal(開催情報.KS(i).Tosu(j)))
 
-                        Yomi = Base & j.ToString("00")
+                        RacePath = Base & j.ToString("00")
                         For k = 0 To 6
                             If App設定.OdzSiki(k) Then
                                 If Run(k) Then
                                     ' A missing file means the odds are still awaited.
-                                    If System.IO.File.Exists(Yomi & Lbl(k)) = False Then
+                                    If System.IO.File.Exists(RacePath & Lbl(k)) = False Then
                                         Pdk(i).Odds(j, k + 1) = "○"
                                     Else
                                         If k < 6 Then
-                                            If Odds_Kakutei(k, Yomi & Lbl(k)) = False Then
+                                            If Odds_Kakutei(k, RacePath & Lbl(k)) = False Then
                                                 Pdk(i).Odds(j, k + 1) = "○"
                                             End If
                                         Else
                                             '複勝の場合は発走時刻と比較して判定する
-                                            If Odds_Kakutei(k, Yomi & Lbl(k)) = False Then
+                                            If Odds_Kakutei(k, RacePath & Lbl(k)) = False Then
                                                 ' For index 6, an unconfirmed file counts as awaited
                                                 ' only after the scheduled start.
                                                 Pdk(i).Odds(j, k + 1) = Start_Check(k, 開催情報.KS(i).Start(j))
@@ -257,7 +257,7 @@ Module パドック
         ReDim Pdk(開催情報.KsSum)
 
         Dim Run(8) As Boolean
-        Dim Yomi As String
+        Dim RacePath As String
         Dim Base As String
 
         For i = 1 To 開催情報.KsSum
@@ -270,17 +270,17 @@ Module パドック
                         If KeyCheck(j) = False Then Continue For
                         Call Odds_Tosu(Run, intVal(開催情報.KS(i).Tosu(j)))
 
-                        Yomi = Base & j.ToString("00")
+                        RacePath = Base & j.ToString("00")
                         ' Only index 6 is handled here, with the same start-time rule as in
                         ' Padock_Load.
                         k = 6
                         If App設定.OdzSiki(k) Then
                             If Run(k) Then
-                                If System.IO.File.Exists(Yomi & Lbl(k)) = False Then
+                                If System.IO.File.Exists(RacePath & Lbl(k)) = False Then
                                     Pdk(i).Odds(j, k + 1) = "○"
                                 Else
                                     '複勝の場合は発走時刻と比較して判定する
-                                    If Odds_Kakutei(k, Yomi & Lbl(k)) = False Then
+                                    If Odds_Kakutei(k, RacePath & Lbl(k)) = False Then
                                         Pdk(i).Odds(j, k + 1) = Start_Check(k, 開催情報.KS(i).Start(j))
                                     End If
                                 End If
@@ -299,7 +299,7 @@ Module パドック
         ReDim Pdk(開催情報.KsSum)
 
         Dim Run(8) As Boolean
-        Dim NTY As String
+        Dim RacePath As String
         Dim Base As String
         Dim S1 As TimeSpan
         Dim DTY, DT1 As DateTime
@@ -332,10 +332,10 @@ Module パドック
                             If KeyCheck(j) = False Then Continue For
                             Call Odds_Tosu(Run, intVal(開催情報.KS(i).Tosu(j)))
 
-                            NTY = Base & j.ToString("00")
+                            RacePath = Base & j.ToString("00")
                             For k = 0 To 5
                                 If App設定.OdzSiki(k) And Run(k) Then
-                                    If System.IO.File.Exists(NTY & Lbl(k)) = False Then
+                                    If System.IO.File.Exists(RacePath & Lbl(k)) = False Then
                                         Pdk(i).Odds(j, k + 1) = "○"
                                     Else
                                         If TimeSpan.TryParse(開催情報.KS(i).Start(j), S1) Then
@@ -349,7 +349,7 @@ Module パドック
                                             ' Outside this window an existing file is not marked,
                                             ' even when unconfirmed.
                                             If Now.TimeOfDay < T1 And Now.TimeOfDay > T2 Then '発走時刻の設定時間前から発走まで
-                                                If Odds_Kakutei(k, NTY & Lbl(k)) = False Then
+                                                If Odds_Kakutei(k, RacePath & Lbl(k)) = False Then
                                                     Pdk(i).Odds(j, k + 1) = "○"
                                                 End If
                                             End If
@@ -361,12 +361,12 @@ Module パドック
                             k = 6
                             If App設定.OdzSiki(k) Then
                                 If Run(k) Then
-                                    If System.IO.File.Exists(NTY & Lbl(k)) = False Then
+                                    If System.IO.File.Exists(RacePath & Lbl(k)) = False Then
                                         Pdk(i).Odds(j, k + 1) = "○"
 
                                     Else
                                         '複勝の場合は発走時刻と比較して判定する
-                                        If Odds_Kakutei(k, NTY & Lbl(k)) = False Then
+                                        If Odds_Kakutei(k, RacePath & Lbl(k)) = False Then
                                             Pdk(i).Odds(j, k + 1) = Start_Check(k, 開催情報.KS(i).Start(j))
                                         End If
                                     End If
