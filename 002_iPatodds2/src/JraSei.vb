@@ -27,7 +27,7 @@ Module JraSei
         Dim G1 As getSei
 
         Dim tmp4() As String = Nothing
-        Dim fromHH, toHH As Integer
+        Dim fromPos, toPos As Integer
 
         Dim StartTime As DateTime = Now
 
@@ -55,13 +55,13 @@ Module JraSei
                 If Trim(tmp) <> "" Then
                     If (InStr(tmp, "/JRADB/accessS.html','", CompareMethod.Text) <> 0) Then
 
-                        ' fromHH is the first character after the key prefix. toHH is the first
+                        ' fromPos is the first character after the key prefix. toPos is the first
                         ' "')" in the line, so the key is the text between them. With a prefix
                         ' ending at 30 and "')" at 41, Mid takes 11 characters.
-                        fromHH = InStr(tmp, "/JRADB/accessS.html','", CompareMethod.Text) + Len("/JRADB/accessS.html','")
-                        toHH = InStr(tmp, "')", CompareMethod.Text)
+                        fromPos = InStr(tmp, "/JRADB/accessS.html','", CompareMethod.Text) + Len("/JRADB/accessS.html','")
+                        toPos = InStr(tmp, "')", CompareMethod.Text)
 
-                        tmp_p = Mid(tmp, fromHH, toHH - fromHH)
+                        tmp_p = Mid(tmp, fromPos, toPos - fromPos)
                         ログイン.HtmPost("http://jra.jp/JRADB/accessS.html", "cname=" & tmp_p)
                         Exit For
 
@@ -104,10 +104,10 @@ Module JraSei
                         If (InStr(tmp, "return doAction('/JRADB/accessS.html','", CompareMethod.Text)) <> 0 Then
                             Kai = Kai + 1
 
-                            fromHH = InStr(tmp, "return doAction('/JRADB/accessS.html','", CompareMethod.Text) + Len("return doAction('/JRADB/accessS.html','")
-                            toHH = InStr(tmp, "')", CompareMethod.Text)
+                            fromPos = InStr(tmp, "return doAction('/JRADB/accessS.html','", CompareMethod.Text) + Len("return doAction('/JRADB/accessS.html','")
+                            toPos = InStr(tmp, "')", CompareMethod.Text)
 
-                            HtmlID = Mid(tmp, fromHH, toHH - fromHH)
+                            HtmlID = Mid(tmp, fromPos, toPos - fromPos)
 
                             ReDim Preserve tmp4(Kai)
                             tmp4(Kai) = HtmlID
@@ -319,12 +319,12 @@ Module JraSei
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim x As Integer = 0
-        Dim fromHH As Integer = 0
-        Dim toHH As Integer = 0
+        Dim fromPos As Integer = 0
+        Dim toPos As Integer = 0
         Dim renban As Integer = 0
 
         Dim RaceCnt1 As String
-        Dim Hidy As String = ""
+        Dim SeiKey As String = ""
 
         Dim BabaAll(0 To 9) As String
         BabaAll(0) = "札幌"
@@ -474,13 +474,13 @@ Module JraSei
                 End If
 
                 If .All(i).TagName.ToLower = "th" Then
-                    ' The results key from a th is held in Hidy until the next race_name cell. The
+                    ' The results key from a th is held in SeiKey until the next race_name cell. The
                     ' th must come before its race_name cell in document order, or that race gets
                     ' the previous race's key.
                     If (InStr(Html, "return doAction('/JRADB/accessS.html','", CompareMethod.Text) <> 0) Then
-                        fromHH = InStr(Html, "return doAction('/JRADB/accessS.html','", CompareMethod.Text) + Len("return doAction('/JRADB/accessS.html','")
-                        toHH = InStr(Html, "')", CompareMethod.Text)
-                        Hidy = Mid(Html, fromHH, toHH - fromHH)
+                        fromPos = InStr(Html, "return doAction('/JRADB/accessS.html','", CompareMethod.Text) + Len("return doAction('/JRADB/accessS.html','")
+                        toPos = InStr(Html, "')", CompareMethod.Text)
+                        SeiKey = Mid(Html, fromPos, toPos - fromPos)
                     End If
                 End If
 
@@ -489,16 +489,16 @@ Module JraSei
                     ' The odds key is stored under the current renban.
                     If (InStr(Html, "return doAction('/JRADB/accessO.html','", CompareMethod.Text) <> 0) Then
 
-                        fromHH = InStr(Html, "return doAction('/JRADB/accessO.html','", CompareMethod.Text) + Len("return doAction('/JRADB/accessO.html','")
-                        toHH = InStr(Html, "')", CompareMethod.Text)
-                        JraDB(BabaNo).PostOdz(renban) = Mid(Html, fromHH, toHH - fromHH)
+                        fromPos = InStr(Html, "return doAction('/JRADB/accessO.html','", CompareMethod.Text) + Len("return doAction('/JRADB/accessO.html','")
+                        toPos = InStr(Html, "')", CompareMethod.Text)
+                        JraDB(BabaNo).PostOdz(renban) = Mid(Html, fromPos, toPos - fromPos)
 
                     End If
 
                     If (cls = "race_name") Then
 
                         JraDB(BabaNo).RaceNo(renban) = renban.ToString
-                        JraDB(BabaNo).PostSei(renban) = Hidy
+                        JraDB(BabaNo).PostSei(renban) = SeiKey
 
 
                         Dim RecA As HtmlElementCollection = .All(i).GetElementsByTagName("td")
