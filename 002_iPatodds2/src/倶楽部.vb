@@ -218,11 +218,11 @@ Module 倶楽部
         '******************************************************************************
         '　機能　：　InternetExplorerに対して要求を発行し取得完了を待つ
         '******************************************************************************
-        Dim postdata As Object = "Content-Type: application/x-www-form-urlencoded" + Chr(13) + Chr(10) 'POSTデータのタイプ
+        Dim headers As Object = "Content-Type: application/x-www-form-urlencoded" + Chr(13) + Chr(10) 'POSTデータのタイプ
         ' The body is sent as EUC-JP bytes, so non-ASCII values arrive in that encoding. The
         ' header line must end with CR LF.
         Dim encode As Encoding = System.Text.Encoding.GetEncoding("euc-jp")
-        Dim web As Object = encode.GetBytes(POST) 'POSTデータの送信データ
+        Dim postBytes As Object = encode.GetBytes(POST) 'POSTデータの送信データ
         Dim targetFrameName As Object = "" 'ターゲットフレーム名
         Dim resultFlg As Boolean = False 'complete待ち結果
         HtmPost = False '結果戻り値
@@ -245,7 +245,7 @@ Module 倶楽部
                         '　　引数３　ターゲットフレーム名
                         '　　引数４　POSTデータの送信データ
                         '　　引数５　ヘッダー（POSTデータのタイプ）
-                        .Navigate(URL, , targetFrameName, web, postdata)
+                        .Navigate(URL, , targetFrameName, postBytes, headers)
                 End Select
                 While Now < endTime
                     ' DoEvents keeps the form responsive and lets the browser's events run while
