@@ -26,13 +26,13 @@ Module App設定
     ''' <summary>
     ''' "" or "\" gives AppPath(), and "C:\data" gives "C:\data\".
     ''' </summary>
-    Public Function chkPath(Yomi As String) As String
-        If Yomi = "\" Or Yomi = "" Then
+    Public Function chkPath(Folder As String) As String
+        If Folder = "\" Or Folder = "" Then
             Return AppPath()
-        ElseIf Right(Yomi, 1) <> "\" Then
-            Return Yomi & "\"
+        ElseIf Right(Folder, 1) <> "\" Then
+            Return Folder & "\"
         End If
-        Return Yomi
+        Return Folder
     End Function
 
 End Module
